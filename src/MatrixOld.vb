@@ -1,8 +1,4 @@
 Namespace WinDipoles
-Public Class C_retMult
-    Public facs As ArrayList
-    Public sVerb As String = ""
-End Class
 
 Public Class FunctionsOld
 
