@@ -40,7 +40,7 @@ Public Class dlgChgTxtToWdp
             End If
 
             Dim newBackupFolder As String
-            Dim backupFoderRoot As String = path & "\txtbackup"
+            Dim backupFoderRoot As String = IO.Path.Combine(path, "txtbackup")
             Dim l As Integer = 1
             Dim suffix As String = ""
 
@@ -84,7 +84,7 @@ Public Class dlgChgTxtToWdp
 
                 Try
                     If chkBackup.Checked Then
-                        File.Copy(txtFilesPath(i), newBackupFolder & "\" & ListBox1.Items(i).ToString)
+                        File.Copy(txtFilesPath(i), newBackupFolder & IO.Path.DirectorySeparatorChar & ListBox1.Items(i).ToString)
                     End If
                 Catch ex As Exception
                     ' A failed copy is counted as an error, but that file is still renamed in the
