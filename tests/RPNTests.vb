@@ -1,0 +1,24 @@
+Public Class RPNTests
+    ' Analysis cells evaluated at Fr = 1 MHz, w = 2*pi*1E6 (C_SistEcsLineales sets vVarsCjos = {w}).
+    ' Inductor 100 nH with Q 200: 1/(X/200 + jX), X = 0.2*pi, gives (5/pi)*(0.005 - j)/1.000025.
+    <Theory>
+    <InlineData("1/50", 0, 0.02, 0)>
+    <InlineData("1/(w*1E-07/200+i*w*1E-07)", 1, 0.0079575482, -1.5915096)>
+    <InlineData("i*w*1E-10", 1, 0, 0.00062831853)>
+    Sub CellAtFrequency(expr As String, nVars As Integer, re As Double, im As Double)
+        Dim cell As RPN = RPN.parse(expr, True)
+        Assert.Equal(nVars, cell.vars.Length)
+        RPN.vVarsCjos = {New ComplexOld(2 * Math.PI * 1000000.0)}
+        Dim v As ComplexOld = cell.eval()
+        Assert.Equal(re, v.Re, 7)
+        Assert.Equal(im, v.Im, 7)
+    End Sub
+
+    ' Unary minus and operators must not change the stored constants: a second eval is the same.
+    <Fact>
+    Sub EvalTwiceKeepsConstants()
+        Dim cell As RPN = RPN.parse("2^2-1/50+-1", True)
+        Assert.Equal(2.98, cell.eval().Re, 10)
+        Assert.Equal(2.98, cell.eval().Re, 10)
+    End Sub
+End Class
