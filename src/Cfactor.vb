@@ -159,6 +159,17 @@ Public Class CFactor
             exp1(i) = value
         End Set
     End Property
+    ''' <summary>
+    ''' Exponent of variable i, so that a factor can be indexed: f(0), fact(i) = 1.
+    ''' </summary>
+    Default Public Property Item(ByVal i As Integer) As Object
+        Get
+            Return exp1(i)
+        End Get
+        Set(ByVal value As Object)
+            exp1(i) = value
+        End Set
+    End Property
     Public Shared Function opMult2(ByVal nID As Integer, ByVal A As CFactor, ByVal B As CFactor) As CFactor
         Dim FactorC = New CFactor(nID, A, A.vars)
         FactorC.opMult(B)
