@@ -1,3 +1,4 @@
+Imports WinDipoles.Windipoles
 Namespace WinDipoles
 ''' <summary>
 ''' Holds a linear system whose cells are RPN expressions and solves it at a given frequency.
@@ -180,7 +181,7 @@ Public Class C_SistEcsLineales
                         For k = 0 To A2(i, j).vars.Length - 1
                             Dim m = A2(i, j).vars(k).Length
                             Dim io = Array.IndexOf(vnoms,
-                                Left(A2(i, j).vars(k), m - 2))
+                                Strings.Left(A2(i, j).vars(k), m - 2))
                             vsc(k) = vcjo(io)
                         Next k
 

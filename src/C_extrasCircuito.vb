@@ -1,3 +1,4 @@
+Imports WinDipoles.Windipoles
 Imports System.Globalization
 Imports System.Drawing.Design
 Imports WinDipoles

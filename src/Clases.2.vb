@@ -1,3 +1,4 @@
+Imports WinDipoles.Windipoles
 Imports System.Math
 Imports System.Drawing.Printing
 Imports System.Globalization
@@ -420,7 +421,7 @@ Public Class C_Resonance_Panel
         If vFr(ic) Is Nothing Then Return -1
         ' The point is shifted by the scroll offset into label coordinates. The result is the
         ' index of the first label hit, or -1.
-        pt = Point.Add(pt, New Point(scroll.X, scroll.Y))
+        pt = Point.Add(pt, New Point(Windipoles.scroll.X, Windipoles.scroll.Y))
         For i As Integer = 0 To vFr(ic).Length - 1
             If vFr(ic)(i) IsNot Nothing Then
                 If vFr(ic)(i).cliRct.Contains(pt) Then

@@ -9,10 +9,6 @@ Namespace WinDipoles
 Partial Public Class Windipoles
     Inherits System.Windows.Forms.Form
 
-    Public Shared vRLC()() As C_RLC
-    Public Shared vFr()() As C_Resonance_Panel
-    Public Shared bDspPhase As Boolean
-    Public Shared mndB As Double
     Public Sub shiftRightFrom_cur_vRLC(x As Integer)
         Try
             If cur_vRLC Is Nothing Then Return
@@ -287,66 +283,66 @@ Partial Public Class Windipoles
             Select Case ii
                 Case 0 'tipo = "LC series"
                     vp = {New Point(pt2ad.X - 3 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.L, False, True, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.L, False, True)
                     nourlc.value = Lval : ID_L = nourlc.ID
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.C, False, True, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.C, False, True)
                     nourlc.value = Cval : ID_C = nourlc.ID
                     Thread.Sleep(5)
                 Case 1 ' tipo = "LC series/gnd"
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.connector, False, True, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.connector, False, True)
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.L, False, False, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.L, False, False)
                     nourlc.value = Lval : ID_L = nourlc.ID
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y + ln), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.C, False, False, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.C, False, False)
                     nourlc.value = Cval : ID_C = nourlc.ID
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y + ln * 2), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.ground, False, False, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.ground, False, False)
                     Thread.Sleep(5)
                 Case 2 ' tipo = "LC parallel"
                     vp = {New Point(pt2ad.X - 3 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.connector, False, True, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.connector, False, True)
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.connector, False, False, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.connector, False, False)
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 1 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.connector, False, False, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.connector, False, False)
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.C, False, True, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.C, False, True)
                     nourlc.value = Cval : ID_C = nourlc.ID
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y + ln), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.L, False, True, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.L, False, True)
                     nourlc.value = Lval : ID_L = nourlc.ID
                     Thread.Sleep(5)
                 Case 3 'tipo = "LC parallel/gnd"
                     vp = {New Point(pt2ad.X - 3 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.connector, False, True, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.connector, False, True)
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.connector, False, True, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.connector, False, True)
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 3 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.C, False, False, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.C, False, False)
                     nourlc.value = Cval : ID_C = nourlc.ID
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 3 * ln, pt2ad.Y + ln * 1), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.ground, False, False, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.ground, False, False)
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.L, False, False, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.L, False, False)
                     nourlc.value = Lval : ID_L = nourlc.ID
                     Thread.Sleep(5)
                     vp = {New Point(pt2ad.X - 2 * ln, pt2ad.Y + ln * 1), New Point(0, 0)}
-                    nourlc = nouRLC(vp, enum_RLC.ground, False, False, bGnd:=False)
+                    nourlc = Me.nouRLC(vp, enum_RLC.ground, False, False)
                     Thread.Sleep(5)
             End Select
 
@@ -363,7 +359,7 @@ Partial Public Class Windipoles
                 dlg_LC.dblClick2()
                 dlg_LC.btnFres_Click(dlg_LC.btnFres, Nothing)
             Else
-                dlg_LC.res.dblClick(bClose:=True, dlg_FR:=dlg_LC)
+                dlg_LC.res.dblClick(dlgres:=dlg_LC)
             End If
 
         Catch ex As Exception

@@ -10,8 +10,6 @@ Partial Public Class Windipoles
 
     Private WithEvents printDoc As PrintDocument
 
-    Public Shared vPt()() As C_Pt
-    Public Shared iOverlap()() As Integer
 
     Public Shared Property BLSelIndex As Integer
         Get
@@ -75,14 +73,14 @@ Partial Public Class Windipoles
     End Property
     Public Sub SaveSettings()
         Try
-            Dim spRuta() As String = Split(Application.ExecutablePath, "\")
+            Dim spRuta() As String = Split(Application.ExecutablePath, IO.Path.DirectorySeparatorChar)
             Dim rutaExe As String = spRuta(spRuta.Length - 1)
-            Dim fName As String = Path.GetTempPath & "\" & rutaExe & "_settings.txt"
+            Dim fName As String = Path.GetTempPath & rutaExe & "_settings.txt"
             Dim fromfi As New IO.FileStream(fName, FileMode.Create)
             Dim toSW As New StreamWriter(fromfi)
             Dim i As Integer
             For i = 0 To recentFiles.Length - 1
-                toSW.WriteLine(recentFiles(i))
+                toSW.Write(recentFiles(i) & vbNewLine)
                 ' At most seven entries are written: indices 0 to 6, exiting after index 6.
                 If i > 5 Then Exit For
             Next
@@ -94,7 +92,7 @@ Partial Public Class Windipoles
     End Sub 'end sub save settings
     Public Sub RecoverSettings()
         Try
-            Dim spRuta() As String = Split(Application.ExecutablePath, "\")
+            Dim spRuta() As String = Split(Application.ExecutablePath, IO.Path.DirectorySeparatorChar)
             Dim rutaExe As String = spRuta(spRuta.Length - 1)
             Dim fName As String = Path.GetTempPath & rutaExe & "_settings.txt"
             If File.Exists(fName) = False Then Exit Sub
@@ -273,15 +271,13 @@ Partial Public Class Windipoles
 
     End Sub 'Ends sub Form1_Load
 
-    Public Shared vLb()() As C_Label
-    Public Shared vMrk2()() As C_Marker2
 
     <STAThread()> _
     Public Shared Function Main(ByVal sParam() As String) As Integer
         Dim i As Integer
         Dim f1 As Windipoles = Nothing
         Try
-            f1 = New Windipoles
+            f1 = My.Forms.Windipoles
             f1.Show()
             Dim saParam() As String = sParam
             ' The passed arguments are replaced by GetCommandLineArgs, whose element 0 is the

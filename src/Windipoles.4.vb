@@ -2,8 +2,6 @@ Namespace WinDipoles
 Partial Public Class Windipoles
     Inherits System.Windows.Forms.Form
 
-    Public Shared vPt()() As C_Pt
-    Public Shared vLb()() As C_Label
     Dim fz As Boolean
 
     Public Sub initCircuit(ByVal nCirc As Integer)

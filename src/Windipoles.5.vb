@@ -1,5 +1,5 @@
-Imports WinDipoles.C_RLC.enum_RLC
-Imports WinDipoles.C_RLC.enum_groupRLC
+Imports WinDipoles.enum_RLC
+Imports WinDipoles.enum_groupRLC
 Imports System.Threading
 Imports System.Math
 Imports System.Drawing.Printing
@@ -8,9 +8,7 @@ Namespace WinDipoles
 Partial Public Class Windipoles
     Inherits System.Windows.Forms.Form
 
-    Public Shared vLb()() As C_Label 'vector de etiquetas con los micr/p/n/n.. 
 
-    Public Shared Property panel1 As C_Panel
 
     '------------------------------------------------------------------------------------------------------btnR.Click
     Private Sub btn_Click(sender As Object, e As System.EventArgs) Handles btnR.Click,
@@ -18,7 +16,7 @@ Partial Public Class Windipoles
         btnLnOblicua.Click, btnGround.Click, AddConectorToolStripMenuItem.Click, AddRToolStripMenuItem.Click, AddLToolStripMenuItem.Click, AddCToolStripMenuItem.Click,
         AddgroundToolStripMenuItem.Click, AddS2PToolStripMenuItem.Click, AddTransformerToolStripMenuItem.Click, AddS4PToolStripMenuItem.Click, AddS3PToolStripMenuItem.Click,
         AddInductiveCouplerToolStripMenuItem.Click, btnWire.Click
-        Dim stip As C_RLC.enum_RLC
+        Dim stip As enum_RLC
         Dim Name As String, bOblicuo As Boolean, Hor As Boolean
         Dim pt() As Point
 
@@ -139,7 +137,7 @@ Partial Public Class Windipoles
         End If
 
         ' Only tipo s2p creates a C_S2P; callers cast the result to C_S2P only in that case.
-        If tipo = C_RLC.enum_RLC.s2p Then
+        If tipo = enum_RLC.s2p Then
             Dim c As C_S2P = New C_S2P(SplitContainer1.Panel1, 0, tipo, pos(0), pos(1), bBlockPosition, tipo2)
             cur_vRLC = c
         Else
@@ -258,10 +256,10 @@ Partial Public Class Windipoles
 
         vLb(curCirc) = c.vLB
         '-----------fin correct-----------------
-        Dim l As C_RLC() = C_RLC.getID_tipo(C_RLC.enum_RLC.link)
+        Dim l As C_RLC() = C_RLC.getID_tipo(enum_RLC.link)
         For i As Integer = 0 To l.Length - 1
             Dim a As C_Link = l(i).oLink
-            a.dblClickLink()
+            a.dblClickLink(Nothing)
         Next
     End Sub
 

@@ -10,14 +10,10 @@ Partial Public Class Windipoles
     Inherits System.Windows.Forms.Form
 
 #Region "Datos circuito actual -> curCirc -> Enteros en BB"
-    Public Shared vPt()() As C_Pt
 #End Region
 #Region "Objetos circuito "
-    Public Shared iOverlap()() As Integer
-    Public Shared vLb()() As C_Label
 #End Region
 #Region "Matching"
-    Public Shared vMrk2()() As C_Marker2
 #End Region
 
     Private Sub TabControl1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged

@@ -3,8 +3,6 @@ Partial Public Class Windipoles
     Inherits System.Windows.Forms.Form
 
     ' associated with multiples circuits
-    Public Shared vLb()() As C_Label
-    Public Shared bDspZout As Boolean
 
     Function fileNameWithoutExtension() As String
         ' Outside the Try, so an out-of-range curCirc throws to the caller. Inside the Try, an

@@ -1,3 +1,4 @@
+Imports WinDipoles.Windipoles
 Namespace WinDipoles
 Public Class C_Link
     Public dlgLink As New dlg_Link()
@@ -354,5 +355,52 @@ Public Class NumericUpDownCell
             Return 0
         End Get
     End Property
+End Class
+Public Class NumericUpDownEditingControl
+    Inherits NumericUpDown
+    Implements IDataGridViewEditingControl
+    Public Property EditingControlDataGridView As DataGridView Implements IDataGridViewEditingControl.EditingControlDataGridView
+    Public Property EditingControlRowIndex As Integer Implements IDataGridViewEditingControl.EditingControlRowIndex
+    Public Property EditingControlValueChanged As Boolean Implements IDataGridViewEditingControl.EditingControlValueChanged
+    Public Property EditingControlFormattedValue As Object Implements IDataGridViewEditingControl.EditingControlFormattedValue
+        Get
+            Return Value.ToString()
+        End Get
+        Set(value As Object)
+            Dim d As Decimal
+            If Decimal.TryParse(CStr(value), d) Then Me.Value = Math.Max(Minimum, Math.Min(Maximum, d))
+        End Set
+    End Property
+    Public ReadOnly Property EditingPanelCursor As Cursor Implements IDataGridViewEditingControl.EditingPanelCursor
+        Get
+            Return MyBase.Cursor
+        End Get
+    End Property
+    Public ReadOnly Property RepositionEditingControlOnValueChange As Boolean Implements IDataGridViewEditingControl.RepositionEditingControlOnValueChange
+        Get
+            Return False
+        End Get
+    End Property
+    Public Function GetEditingControlFormattedValue(context As DataGridViewDataErrorContexts) As Object Implements IDataGridViewEditingControl.GetEditingControlFormattedValue
+        Return EditingControlFormattedValue
+    End Function
+    Public Sub ApplyCellStyleToEditingControl(style As DataGridViewCellStyle) Implements IDataGridViewEditingControl.ApplyCellStyleToEditingControl
+        Font = style.Font
+    End Sub
+    Public Function EditingControlWantsInputKey(key As Keys, dataGridViewWantsInputKey As Boolean) As Boolean Implements IDataGridViewEditingControl.EditingControlWantsInputKey
+        Select Case key And Keys.KeyCode
+            Case Keys.Up, Keys.Down, Keys.Left, Keys.Right, Keys.Home, Keys.End : Return True
+        End Select
+        Return Not dataGridViewWantsInputKey
+    End Function
+    Public Sub PrepareEditingControlForEdit(selectAll As Boolean) Implements IDataGridViewEditingControl.PrepareEditingControlForEdit
+        If selectAll Then [Select](0, Text.Length)
+    End Sub
+    Protected Overrides Sub OnValueChanged(e As EventArgs)
+        ' Tells the grid that the cell holds a new value.
+        EditingControlValueChanged = True
+        If EditingControlDataGridView IsNot Nothing Then EditingControlDataGridView.NotifyCurrentCellDirty(True)
+        MyBase.OnValueChanged(e)
+    End Sub
 End Class
 End Namespace

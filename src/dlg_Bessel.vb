@@ -689,8 +689,8 @@ Public Class dlg_Bessel
                         End If
                         vNum(0) &= "+"
                     Next
-                    If Right(vNum(0), 1) = "+" OrElse Right(vNum(0), 1) = "-" Then vNum(0) = Mid(vNum(0), 1, Len(vNum(0)) - 1)
-                    If Right(vNum(1), 1) = "+" OrElse Right(vNum(1), 1) = "-" Then vNum(1) = Mid(vNum(0), 1, Len(vNum(1)) - 1)
+                    If Strings.Right(vNum(0), 1) = "+" OrElse Strings.Right(vNum(0), 1) = "-" Then vNum(0) = Mid(vNum(0), 1, Len(vNum(0)) - 1)
+                    If Strings.Right(vNum(1), 1) = "+" OrElse Strings.Right(vNum(1), 1) = "-" Then vNum(1) = Mid(vNum(0), 1, Len(vNum(1)) - 1)
 
                     Dim js As VarsAndFns = Nothing
                     Dim pe0 = matrixParser.parse(vNum(0), "", js, -1, True)

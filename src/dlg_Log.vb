@@ -6,11 +6,11 @@ Public Class dlg_Log
     Private Shared path As String = ""
 
     Shared Sub New()
-        Dim parts As String() = Split(Application.ExecutablePath, "\")
+        Dim parts As String() = Split(Application.ExecutablePath, IO.Path.DirectorySeparatorChar)
         Dim exename As String = parts(parts.Length - 1)
         ' The file name keeps the extension: "C:\Tools\App.exe" gives "App.exe_Log.txt" in the
         ' temp folder.
-        path = System.IO.Path.GetTempPath + "\" + exename + "_Log.txt"
+        path = System.IO.Path.GetTempPath + exename + "_Log.txt"
     End Sub
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
