@@ -261,7 +261,7 @@ Partial Public Class Windipoles
 
         DSP()
         ' sender.text is late-bound; the clicked item's text labels the saved state.
-        state(0).guardaEstado(sender.text, False)
+        state(curCirc).guardaEstado(sender.text, False)
     End Sub
     Private Sub mnChangeLoad_Click(sender As System.Object, e As System.EventArgs) Handles mnChangeLoad.Click
         Dim cnt As Int32 = 0
@@ -320,7 +320,7 @@ Partial Public Class Windipoles
             C_RLC.deselectAll(vRLC(curCirc))
         End If
 
-        state(0).guardaEstado(sender.text, False)
+        state(curCirc).guardaEstado(sender.text, False)
         DSP()
     End Sub
    
