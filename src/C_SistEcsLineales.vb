@@ -187,6 +187,7 @@ Public Class C_SistEcsLineales
                         RPN.vVarsCjos = vsc
 
                         valsf2(i)(j) = A2(i, j).eval
+                        vsc = {vcjo(vcjo.Length - 1)} : RPN.vVarsCjos = vsc
                     Else
                         valsf2(i)(j) = A2(i, j).eval
                     End If

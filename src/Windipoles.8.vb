@@ -517,7 +517,7 @@ again:  Dim cnt As Int32 = vRLC(curCirc).Length
         DSP()
     End Sub
     Private Sub mnDspZmarkers_Click(sender As System.Object, e As System.EventArgs) Handles mnDspZmarkers.Click
-        bdspMrk = CBool(sender.checked)
+        bDspMrkB = CBool(sender.checked)
         DSP()
     End Sub
 

@@ -164,7 +164,7 @@ Partial Public Class dlg_Match
                 ' iOverlap may hold fewer rows than oA. The loop stops there rather than index
                 ' past it.
                 If iCirc >= Windipoles.iOverlap.Length Then Exit For
-                i = Windipoles.iOverlap(Windipoles.curCirc)(iCirc)
+                i = Windipoles.iOverlap(curCirc0)(iCirc)
                 If i > 0 OrElse iCirc = curCirc0 Then
                     i = iCirc
                     If iCirc = curCirc0 Then
@@ -193,12 +193,13 @@ Partial Public Class dlg_Match
                         Z0 = getMatchingImpedance(Windipoles.oA(i), Fr)
                         ' bMatchOK is set by getMatchingImpedance. False ends the loop, and the
                         ' remaining circuits are not matched.
-                        If bMatchOK = False Then Exit Sub
+                        If bMatchOK = False Then Windipoles.curCirc = curCirc0 : Exit Sub
 
                     End With
                 End If
 
             Next
+            Windipoles.curCirc = curCirc0
             Me.btnApply.Focus()
         Catch ex As Exception
             Dim s As String = ex.ToString
