@@ -511,8 +511,7 @@ again:  Dim cnt As Int32 = vRLC(curCirc).Length
         If rslt = DialogResult.OK OrElse rslt = DialogResult.Yes Then state(curCirc).guardaEstado("Markers edited", False) : DSP()
     End Sub
     Private Sub mnDspGMarkers_Click(sender As System.Object, e As System.EventArgs) Handles mnDspGMarkers.Click
-        ' Shares the single bdspMrk flag with mnDspZmarkers, so the item clicked last sets it for
-        ' both.
+        ' Gain markers; the Zin/Zout markers have their own flag, bDspMrkB (mnDspZmarkers).
         bdspMrk = CBool(sender.checked)
         DSP()
     End Sub
