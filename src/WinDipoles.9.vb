@@ -611,7 +611,7 @@ Partial Public Class Windipoles
                 ' At most six recent files are listed, numbered from 1, and only the part after
                 ' the last "\" is shown.
                 If i > 5 Then Exit For
-                Dim vs() As String = Split(recentFiles(i), "\")
+                Dim vs() As String = Split(recentFiles(i), IO.Path.DirectorySeparatorChar)
                 Dim nouitem As System.Windows.Forms.ToolStripItem
                 nouitem = FileToolStripMenuItem.DropDownItems.Add(String.Format("{0} ", inume) + vs(vs.Length - 1))
                 AddHandler nouitem.Click, AddressOf recentFile_Click

@@ -334,7 +334,7 @@ Partial Public Class Windipoles
             ap = Split(System.Windows.Forms.Application.ExecutablePath, "\")
             ReDim Preserve ap(ap.Length - 2)
             Dim fullPath As String = SaveFileDialog1.FileName
-            aFile = Split(fullPath, "\")
+            aFile = Split(fullPath, IO.Path.DirectorySeparatorChar)
             ' FileMode.Create overwrites an existing file.
             Dim fs As New System.IO.FileStream(fullPath, IO.FileMode.Create)
             Dim w As System.IO.StreamWriter = New System.IO.StreamWriter(fs)

@@ -30,7 +30,7 @@ Partial Public Class Windipoles
             If Not bNewTab Then
                 'substituir
                 fileName(curCirc) = nomFile
-                Dim spl2() As String = Split(fileName(curCirc), "\")
+                Dim spl2() As String = Split(fileName(curCirc), IO.Path.DirectorySeparatorChar)
                 Dim i As Integer = InStrRev(spl2(spl2.Length - 1), ".")
                 ' The tab title is the last path part cut before its last dot. For example,
                 ' "C:\a\filter.v1.txt" becomes "filter.v1".
@@ -57,7 +57,7 @@ Partial Public Class Windipoles
                 ReDim Preserve pnlMrkB(iCount)
                 ReDim Preserve vMrk2(iCount)
                 fileName(iCount) = nomFile
-                Dim spl2() As String = Split(fileName(iCount), "\")
+                Dim spl2() As String = Split(fileName(iCount), IO.Path.DirectorySeparatorChar)
                 Dim i As Integer = InStrRev(spl2(spl2.Length - 1), ".")
                 Dim tpg As New TabPage(Mid(spl2(spl2.Length - 1), 1, i - 1))
                 AddHandler tpg.GotFocus, AddressOf TabPage_GotFocus
