@@ -1,0 +1,55 @@
+Imports WinDipoles.Windipoles
+' The program keeps its circuits in Shared fields, so no two tests may run at the same time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class C_EstadoTests
+    Shared form As WinDipoles.Windipoles
+    ' The main form, loaded once; each test starts from the default circuit with a new history
+    ' whose only entry is "Start".
+    Shared Function NewForm() As WinDipoles.Windipoles
+        If form Is Nothing Then form = New WinDipoles.Windipoles : form.Show()
+        state(0) = Nothing
+        form.initCircuit(0)
+        state(0) = New C_Estado(form)
+        Return form
+    End Function
+    Shared Function LoadR() As C_RLC
+        Return vRLC(0).First(Function(r) r.tipo = enum_RLC.R AndAlso r.group = enum_groupRLC.load)
+    End Function
+    Shared Sub Key(f As WinDipoles.Windipoles, k As Keys)
+        f.All_KeyDown(Nothing, New KeyEventArgs(k))
+    End Sub
+
+    <Fact>
+    Sub CtrlZ_undoes_a_value_change_and_CtrlY_redoes_it()
+        Dim f = NewForm()
+        LoadR().value = 75
+        Assert.Equal(2, f.ToolStripLB1.Items.Count)
+        Key(f, Keys.Control Or Keys.Z)
+        Assert.Equal(50, LoadR().value)
+        Assert.Equal(0, BLSelIndex)
+        Key(f, Keys.Control Or Keys.Y)
+        Assert.Equal(75, LoadR().value)
+        Assert.Equal(2, f.ToolStripLB1.Items.Count)
+    End Sub
+
+    <Fact>
+    Sub Saving_skips_an_equal_state_drops_later_entries_and_merges_with_canPop()
+        Dim f = NewForm()
+        state(0).guardaEstado("nothing changed", False)
+        Assert.Equal(1, f.ToolStripLB1.Items.Count)
+        LoadR().value = 75
+        LoadR().value = 80
+        BLSelIndex = 0
+        LoadR().value = 90
+        Assert.Equal(2, f.ToolStripLB1.Items.Count)
+        vExtras(0).Q = 7
+        state(0).guardaEstado("Shift right", canPop:=True)
+        vExtras(0).Q = 8
+        state(0).guardaEstado("Shift right", canPop:=True)
+        Assert.Equal({"Start", "R= 90 Ω", "Shift right"}, f.ToolStripLB1.Items.Cast(Of String).ToArray)
+        Key(f, Keys.Escape)
+        Assert.Equal(90, LoadR().value)
+        Assert.NotEqual(7, vExtras(0).Q)
+    End Sub
+End Class
