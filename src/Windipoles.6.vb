@@ -359,6 +359,8 @@ Partial Public Class Windipoles
                 End If
 
             End If
+            ' Mono keeps the old distance after an orientation change; setting it clamps it to the panel as .NET does.
+            SplitContainer2.SplitterDistance = SplitContainer2.SplitterDistance
         Catch ex As Exception
             dlg_Log.logfile(ex, "")
         Finally
