@@ -83,6 +83,7 @@ Partial Public Class Windipoles
                             If index + 1 < vMrk2.Length Then vMrk2(index) = vMrk2(index + 1)
                             If index + 1 < pnlMrk.Length Then pnlMrk(index) = pnlMrk(index + 1)
                             If index + 1 < pnlMrkB.Length Then pnlMrkB(index) = pnlMrkB(index + 1)
+                            If index + 1 < vBLSelIndex.Length Then vBLSelIndex(index) = vBLSelIndex(index + 1)
                         Catch ex As Exception
                             dlg_Log.logfile(ex, "")
                         End Try
@@ -152,6 +153,7 @@ Partial Public Class Windipoles
                     vMrk2(index) = vMrk2(CirToKeep)
                     pnlMrk(index) = pnlMrk(CirToKeep)
                     pnlMrkB(index) = pnlMrkB(CirToKeep)
+                    If CirToKeep < vBLSelIndex.Length Then vBLSelIndex(index) = vBLSelIndex(CirToKeep)
 
                     ' Selecting tab 0 fires SelectedIndexChanged, which sets curCirc to 0.
                     wd.TabControl1.SelectedIndex = 0

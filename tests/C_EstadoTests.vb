@@ -8,6 +8,7 @@ Public Class C_EstadoTests
     ' whose only entry is "Start".
     Shared Function NewForm() As WinDipoles.Windipoles
         If form Is Nothing Then form = New WinDipoles.Windipoles : form.Show()
+        form.TabControl1.SelectedIndex = 0 : curCirc = 0
         state(0) = Nothing
         form.initCircuit(0)
         state(0) = New C_Estado(form)
@@ -51,5 +52,21 @@ Public Class C_EstadoTests
         Key(f, Keys.Escape)
         Assert.Equal(90, LoadR().value)
         Assert.NotEqual(7, vExtras(0).Q)
+    End Sub
+
+    <Fact>
+    Sub Closing_a_tab_keeps_the_history_position_of_the_tab_after_it()
+        Dim f = NewForm(), t = GetType(WinDipoles.Windipoles)
+        Dim bf = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        t.GetMethod("NewToolStripMenuItem_Click", bf).Invoke(f, {f.NewToolStripMenuItem, EventArgs.Empty})
+        t.GetMethod("NewToolStripMenuItem_Click", bf).Invoke(f, {f.NewToolStripMenuItem, EventArgs.Empty})
+        Dim n = f.TabControl1.TabCount - 1
+        vExtras(n).Q = 7
+        state(n).guardaEstado("Q changed", False)
+        f.TabControl1.SelectedIndex = n - 1
+        t.GetMethod("TabContext_MouseClick", bf).Invoke(f, {f.CloseToolStripMenuItem, EventArgs.Empty})
+        f.TabControl1.SelectedIndex = 0
+        f.TabControl1.SelectedIndex = n - 1
+        Assert.Equal(7, vExtras(n - 1).Q)
     End Sub
 End Class
