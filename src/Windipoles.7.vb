@@ -10,14 +10,10 @@ Partial Public Class Windipoles
     Inherits System.Windows.Forms.Form
 
 #Region "Datos circuito actual -> curCirc -> Enteros en BB"
-    Public Shared vPt()() As C_Pt
 #End Region
 #Region "Objetos circuito "
-    Public Shared iOverlap()() As Integer
-    Public Shared vLb()() As C_Label
 #End Region
 #Region "Matching"
-    Public Shared vMrk2()() As C_Marker2
 #End Region
 
     Private Sub TabControl1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
@@ -87,6 +83,7 @@ Partial Public Class Windipoles
                             If index + 1 < vMrk2.Length Then vMrk2(index) = vMrk2(index + 1)
                             If index + 1 < pnlMrk.Length Then pnlMrk(index) = pnlMrk(index + 1)
                             If index + 1 < pnlMrkB.Length Then pnlMrkB(index) = pnlMrkB(index + 1)
+                            If index + 1 < vBLSelIndex.Length Then vBLSelIndex(index) = vBLSelIndex(index + 1)
                         Catch ex As Exception
                             dlg_Log.logfile(ex, "")
                         End Try
@@ -156,6 +153,7 @@ Partial Public Class Windipoles
                     vMrk2(index) = vMrk2(CirToKeep)
                     pnlMrk(index) = pnlMrk(CirToKeep)
                     pnlMrkB(index) = pnlMrkB(CirToKeep)
+                    If CirToKeep < vBLSelIndex.Length Then vBLSelIndex(index) = vBLSelIndex(CirToKeep)
 
                     ' Selecting tab 0 fires SelectedIndexChanged, which sets curCirc to 0.
                     wd.TabControl1.SelectedIndex = 0
