@@ -1,7 +1,5 @@
 Imports System.IO
 
-' Tests that drive forms share one collection: Mono's WinForms/libgdiplus crash when two run in parallel.
-<Collection("WinForms")>
 Public Class ChgTxtToWdpTests
     ' The dialog's Browse and Convert open modal windows (folder browser, MsgBox); a timer running in their
     ' message loop closes each with OK and keeps the text of Mono's message boxes.

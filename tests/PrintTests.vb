@@ -1,12 +1,12 @@
 Imports System.Drawing.Printing
 Imports System.Reflection
 
-<Collection("WinForms")>
 Public Class PrintTests
     ' File > Print network: the form's own printDoc_PrintPage renders a preview page (no printer needed).
     <Fact>
     Sub PrintPageDrawsTitleAndNetwork()
-        Dim w As New WinDipoles.Windipoles
+        ' The circuits are Shared: use the loaded main form if another test made one.
+        Dim w = If(WinDipoles.Windipoles.wd, New WinDipoles.Windipoles)
         w.Show()
         Dim t = GetType(WinDipoles.Windipoles), nb = BindingFlags.NonPublic Or BindingFlags.Instance
         t.GetField("strPrint", nb).SetValue(w, "network")
@@ -14,7 +14,6 @@ Public Class PrintTests
         Dim doc As New PrintDocument With {.PrintController = New PreviewPrintController}
         t.GetProperty("printDoc", nb).SetValue(w, doc) ' WithEvents property: hooks printDoc_PrintPage
         doc.Print()
-        w.Close()
         Dim pg As New Bitmap(CType(doc.PrintController, PreviewPrintController).GetPreviewPageInfo()(0).Image)
         Dim dark = Function(y0 As Integer, y1 As Integer) Enumerable.Range(y0, y1 - y0).Sum(
             Function(y) Enumerable.Range(0, pg.Width).Count(Function(x) pg.GetPixel(x, y).GetBrightness() < 0.6))
