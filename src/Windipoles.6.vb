@@ -186,7 +186,7 @@ Partial Public Class Windipoles
             bAnalyseError(curCirc) = True
             ' Both panels get blank white bitmaps so the new tab does not show the previous
             ' circuit's chart.
-            Dim bmp As New System.Drawing.Bitmap(panelB.Width, panelB.Height)
+            Dim bmp As New System.Drawing.Bitmap(Math.Max(1, panelB.Width), Math.Max(1, panelB.Height)) ' Mono leaves a tiled-away Z panel 0 high
             Dim g As Graphics = Graphics.FromImage(bmp)
             g.Clear(Color.White)
             panelB.BackgroundImage = bmp
@@ -359,8 +359,6 @@ Partial Public Class Windipoles
                 End If
 
             End If
-            ' Mono keeps the old distance after an orientation change; setting it clamps it to the panel as .NET does.
-            SplitContainer2.SplitterDistance = SplitContainer2.SplitterDistance
         Catch ex As Exception
             dlg_Log.logfile(ex, "")
         Finally
