@@ -9,24 +9,24 @@ Public Class AnalysisTests
     ' The example circuit's frame: 50 ohm source (39,49)-(99,49), load port (159,49), 50 ohm load;
     ' parts go between x 99 and 159. Runs grafico.getPoints over 1-30 MHz as the panel paint does.
     Shared Function Sweep(gain As String, ParamArray user() As C_RLC) As C_Analyse
-        Windipoles.vRLC = {New C_RLC() {Part(enum_RLC.R, 50, 39, 49, 39, 109, 1), Part(enum_RLC.source, 0, 39, 109, 39, 110, 1),
+        WinDipoles.Windipoles.vRLC = {New C_RLC() {Part(enum_RLC.R, 50, 39, 49, 39, 109, 1), Part(enum_RLC.source, 0, 39, 109, 39, 110, 1),
             Part(enum_RLC.connector, 0, 39, 49, 99, 49, 1), Part(enum_RLC.connector, 0, 159, 49, 219, 49, 2),
             Part(enum_RLC.R, 50, 219, 49, 219, 109, 2), Part(enum_RLC.ground, 0, 219, 109, 219, 119, 2)}.Concat(user).ToArray}
-        Windipoles.curCirc = 0
-        Windipoles.vMrk2 = {New C_Marker2() {}}
-        Windipoles.vExtras(0) = New C_extrasCircuito With {.yf = -90}
-        Windipoles.GainType = gain
-        Windipoles.grf = New grafico(Nothing) : Windipoles.grfB = New grafico(Nothing)
-        Windipoles.grf.setParameters(True, 1000000.0, 30000000.0, 10, -90, 1, 1, 1, 0, False)
-        Windipoles.grfB.setParameters(True, 1000000.0, 30000000.0, 0, 200, 1, 1, 1, 1, False)
-        Windipoles.grf.getBackground(600, 400) : Windipoles.grfB.getBackground(600, 400)
-        Return Windipoles.grf.getPoints(New C_Analyse)
+        WinDipoles.Windipoles.curCirc = 0
+        WinDipoles.Windipoles.vMrk2 = {New C_Marker2() {}}
+        WinDipoles.Windipoles.vExtras(0) = New C_extrasCircuito With {.yf = -90}
+        WinDipoles.Windipoles.GainType = gain
+        WinDipoles.Windipoles.grf = New grafico(Nothing) : WinDipoles.Windipoles.grfB = New grafico(Nothing)
+        WinDipoles.Windipoles.grf.setParameters(True, 1000000.0, 30000000.0, 10, -90, 1, 1, 1, 0, False)
+        WinDipoles.Windipoles.grfB.setParameters(True, 1000000.0, 30000000.0, 0, 200, 1, 1, 1, 1, False)
+        WinDipoles.Windipoles.grf.getBackground(600, 400) : WinDipoles.Windipoles.grfB.getBackground(600, 400)
+        Return WinDipoles.Windipoles.grf.getPoints(New C_Analyse)
     End Function
     Shared Function Zin() As Double
-        Return Windipoles.ZinMx.Y * Windipoles.grfB.ytg2 + Windipoles.grfB.ya2
+        Return WinDipoles.Windipoles.ZinMx.Y * WinDipoles.Windipoles.grfB.ytg2 + WinDipoles.Windipoles.grfB.ya2
     End Function
     Shared Function Zout() As Double
-        Return Windipoles.ZoutMx.Y * Windipoles.grfB.ytg2 + Windipoles.grfB.ya2
+        Return WinDipoles.Windipoles.ZoutMx.Y * WinDipoles.Windipoles.grfB.ytg2 + WinDipoles.Windipoles.grfB.ya2
     End Function
 
     ' 50 ohm source, series 100 ohm, 50 ohm load: gain and return loss -6.02 dB, Zin = Zout = 150.
@@ -35,9 +35,9 @@ Public Class AnalysisTests
     <InlineData("P")>
     Sub SeriesR(gain As String)
         Sweep(gain, Part(enum_RLC.R, 100, 99, 49, 159, 49))
-        Assert.Equal(-6.0206, Windipoles.Gmn.Y, 3)
-        Assert.Equal(-6.0206, Windipoles.Gmx.Y, 3)
-        Assert.Equal(-6.0206, Windipoles.RLmn.Y, 3)
+        Assert.Equal(-6.0206, WinDipoles.Windipoles.Gmn.Y, 3)
+        Assert.Equal(-6.0206, WinDipoles.Windipoles.Gmx.Y, 3)
+        Assert.Equal(-6.0206, WinDipoles.Windipoles.RLmn.Y, 3)
         Assert.Equal(150, Zin(), 3)
         Assert.Equal(150, Zout(), 3)
     End Sub
@@ -48,10 +48,10 @@ Public Class AnalysisTests
         Dim L = Part(enum_RLC.L, 1000, 99, 49, 159, 49) : L.Q = 200
         Dim oA = Sweep("V", L)
         For Each m In {oA.mrkG, oA.mrk}
-            Dim x = 2 * Math.PI * Windipoles.ptFr(m.fr - Windipoles.grf.xLeft) * 0.000001
+            Dim x = 2 * Math.PI * WinDipoles.Windipoles.ptFr(m.fr - WinDipoles.Windipoles.grf.xLeft) * 0.000001
             Assert.Equal(20 * Math.Log10(100 / Math.Sqrt((100 + x / 200) ^ 2 + x * x)), m.dbG, 6)
         Next
-        Assert.InRange(Windipoles.ptFr(oA.mrk.fr - Windipoles.grf.xLeft), 29000000.0, 30000000.0)
+        Assert.InRange(WinDipoles.Windipoles.ptFr(oA.mrk.fr - WinDipoles.Windipoles.grf.xLeft), 29000000.0, 30000000.0)
     End Sub
 
     ' Ideal 1:2 transformer: the 50 ohm load is seen as 12.5 ohm, the source as 200 ohm.
@@ -62,7 +62,7 @@ Public Class AnalysisTests
         Sweep("V", t, Part(enum_RLC.ground, 0, 99, 109, 99, 119), Part(enum_RLC.ground, 0, 159, 109, 159, 119))
         Assert.Equal(12.5, Zin(), 3)
         Assert.Equal(200, Zout(), 3)
-        Assert.Equal(20 * Math.Log10(0.8), Windipoles.Gmx.Y, 4)
+        Assert.Equal(20 * Math.Log10(0.8), WinDipoles.Windipoles.Gmx.Y, 4)
     End Sub
 
     ' Matched through line from a Touchstone table: 0 dB, 50 ohm. Cascaded before a coupler, whose
@@ -82,13 +82,13 @@ Public Class AnalysisTests
                        Return l
                    End Function
         Sweep("V", thru(99, 49), gnd(99, 109), gnd(159, 109))
-        Assert.Equal(0, Windipoles.Gmn.Y, 5)
+        Assert.Equal(0, WinDipoles.Windipoles.Gmn.Y, 5)
         Assert.Equal(50, Zin(), 3)
         Sweep("V", link(99, 49), gnd(99, 109), gnd(159, 109))
-        Dim alone = Windipoles.Gmx.Y
+        Dim alone = WinDipoles.Windipoles.Gmx.Y
         Sweep("V", Part(enum_RLC.connector, 0, 99, 49, 99, 189), thru(99, 189), link(159, 189),
               Part(enum_RLC.connector, 0, 219, 49, 219, 189), gnd(99, 249), gnd(159, 249), gnd(219, 249))
-        Assert.Equal(alone, Windipoles.Gmx.Y, 4)
+        Assert.Equal(alone, WinDipoles.Windipoles.Gmx.Y, 4)
     End Sub
 
     ' Nothing between source and load: no short-circuit current, so Zout falls back to the source
@@ -97,7 +97,7 @@ Public Class AnalysisTests
     Sub NoSourceConnected()
         Dim oA = Sweep("V")
         Assert.Equal(50, Zout(), 3)
-        Assert.Equal(-90, Windipoles.RLmn.Y, 6)
+        Assert.Equal(-90, WinDipoles.Windipoles.RLmn.Y, 6)
         Assert.Equal(-90, oA.mrk.dbG, 6)
     End Sub
 End Class

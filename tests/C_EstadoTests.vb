@@ -1,19 +1,6 @@
 Imports WinDipoles.Windipoles
-' The program keeps its circuits in Shared fields, so no two tests may run at the same time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class C_EstadoTests
-    Shared form As WinDipoles.Windipoles
-    ' The main form, loaded once; each test starts from the default circuit with a new history
-    ' whose only entry is "Start".
-    Shared Function NewForm() As WinDipoles.Windipoles
-        If form Is Nothing Then form = New WinDipoles.Windipoles : form.Show()
-        form.TabControl1.SelectedIndex = 0 : curCirc = 0
-        state(0) = Nothing
-        form.initCircuit(0)
-        state(0) = New C_Estado(form)
-        Return form
-    End Function
     Shared Function LoadR() As C_RLC
         Return vRLC(0).First(Function(r) r.tipo = enum_RLC.R AndAlso r.group = enum_groupRLC.load)
     End Function
@@ -23,7 +10,7 @@ Public Class C_EstadoTests
 
     <Fact>
     Sub CtrlZ_undoes_a_value_change_and_CtrlY_redoes_it()
-        Dim f = NewForm()
+        Dim f = Fresh()
         LoadR().value = 75
         Assert.Equal(2, f.ToolStripLB1.Items.Count)
         Key(f, Keys.Control Or Keys.Z)
@@ -36,7 +23,7 @@ Public Class C_EstadoTests
 
     <Fact>
     Sub Saving_skips_an_equal_state_drops_later_entries_and_merges_with_canPop()
-        Dim f = NewForm()
+        Dim f = Fresh()
         state(0).guardaEstado("nothing changed", False)
         Assert.Equal(1, f.ToolStripLB1.Items.Count)
         LoadR().value = 75
@@ -56,7 +43,7 @@ Public Class C_EstadoTests
 
     <Fact>
     Sub Closing_a_tab_keeps_the_history_position_of_the_tab_after_it()
-        Dim f = NewForm(), t = GetType(WinDipoles.Windipoles)
+        Dim f = Fresh(), t = GetType(WinDipoles.Windipoles)
         Dim bf = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         t.GetMethod("NewToolStripMenuItem_Click", bf).Invoke(f, {f.NewToolStripMenuItem, EventArgs.Empty})
         t.GetMethod("NewToolStripMenuItem_Click", bf).Invoke(f, {f.NewToolStripMenuItem, EventArgs.Empty})
