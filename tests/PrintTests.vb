@@ -5,9 +5,7 @@ Public Class PrintTests
     ' File > Print network: the form's own printDoc_PrintPage renders a preview page (no printer needed).
     <Fact>
     Sub PrintPageDrawsTitleAndNetwork()
-        ' The circuits are Shared: use the loaded main form if another test made one.
-        Dim w = If(WinDipoles.Windipoles.wd, New WinDipoles.Windipoles)
-        w.Show()
+        Dim w = Fresh()
         Dim t = GetType(WinDipoles.Windipoles), nb = BindingFlags.NonPublic Or BindingFlags.Instance
         t.GetField("strPrint", nb).SetValue(w, "network")
         t.GetField("dlgPageSet", nb).SetValue(w, New PageSetupDialog With {.PageSettings = New PageSettings})
