@@ -517,7 +517,7 @@ New Double() {0.3129, 0.9080, sqr2, 1.782, 1.9754, 1.9754, 1.782, sqr2, 0.908, 0
             Dim iDir As Integer = IIf(A(2) > A(1), 1, 2)
 
             ' el step 3 es aHigh < aLow, pero da preferencia a fHigh
-            Dim iStep As Integer = Array.IndexOf(A, 3)
+            Dim iStep As Integer = Array.IndexOf(A, 3.0)
             ' iDir picks the spec with the lower attenuation. If an attenuation of exactly 3 is
             ' found, that frequency is taken as fc directly. A(0) is always 0, so index 0 never
             ' matches.
