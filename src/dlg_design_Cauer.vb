@@ -491,7 +491,7 @@ Public Class dlg_design_Cauer
                     Dim template As String
                     template = (epsilon * epsilon).ToString(us) & "*(" & sCn(Cn) & ")^2"
                     Dim dBFormula As String = "10*log10(1+" & template & ")"
-                    dBFormula = Replace(dBFormula, "w", "(" & (F(2) / F(1)).ToString(us) & ")")
+                    dBFormula = Replace(dBFormula, "w", "(" & (Math.Max(F(1), F(2)) / Math.Min(F(1), F(2))).ToString(us) & ")")
                     Dim rpnExpr As RPN = RPN.parse(dBFormula, True)
                     Dim extr As Double = rpnExpr.eval().Re
                     If extr >= Apass Then

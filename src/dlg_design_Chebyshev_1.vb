@@ -497,7 +497,7 @@ Namespace WinDipoles
                     For J = 2 To 9
                         Dim str As String = (epsilon * epsilon).ToString(us) & "*(" & sCn(J) & ")^2"
                         Dim eq As String = "10*" & "log10(1+" & str & ")"
-                        eq = Replace(eq, "w", "(" & (F(2) / F(1)).ToString(us) & ")")
+                        eq = Replace(eq, "w", "(" & (Math.Max(F(1), F(2)) / Math.Min(F(1), F(2))).ToString(us) & ")")
                         Dim frm As New formulas2(0, eq, False)
                         Dim temp As Double = frm.retCoef.coef(0).c(0)
                         If temp >= Att Then
