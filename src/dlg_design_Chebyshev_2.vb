@@ -69,7 +69,7 @@ Public Class dlg_design_Chebyshev_2
                 Dim circ As String = Windipoles.aStrCircuito()
                 Windipoles.BLSelIndex = nIniBl
                 Windipoles.parseCircuitoDsp(circ)
-                Windipoles.state(Windipoles.curCirc).guardaEstado("Add Chebyshev I", False)
+                Windipoles.state(Windipoles.curCirc).guardaEstado("Add Chebyshev II", False)
                 bDone = True
                 bRes = True
             End If
@@ -78,7 +78,7 @@ Public Class dlg_design_Chebyshev_2
                 Dim circ As String = Windipoles.aStrCircuito()
                 Windipoles.BLSelIndex = nIniBl
                 Windipoles.parseCircuitoDsp(circ)
-                Windipoles.state(Windipoles.curCirc).guardaEstado("Add Chebyshev I", False)
+                Windipoles.state(Windipoles.curCirc).guardaEstado("Add Chebyshev II", False)
                 bDone = True
                 bRes = True
             End If
