@@ -1,0 +1,163 @@
+Imports WinDipoles.Windipoles
+
+' Filter design and value scaling, each through its menu item on the running form: the modal
+' dialog is driven from a timer tick while ShowDialog runs, as a user would.
+Public Class FilterTests
+    Shared Function Ctl(Of T As Control)(d As Form, name As String) As T
+        Return d.Controls.Find(name, True)(0)
+    End Function
+    Shared Sub Click(d As Form, name As String)
+        Ctl(Of Button)(d, name).PerformClick()
+    End Sub
+    ' Sets the named boxes (radio buttons and check boxes are checked when named alone).
+    Shared Sub Fill(d As Form, ParamArray kv() As String)
+        Dim i = 0
+        Do While i < kv.Length
+            Dim c = Ctl(Of Control)(d, kv(i))
+            If TypeOf c Is ButtonBase Then
+                CType(c, Object).Checked = True : i += 1
+            Else
+                c.Text = kv(i + 1) : i += 2
+            End If
+        Loop
+    End Sub
+    ' Clicks the menu item; act gets the modal dialog it opens, which is closed afterwards.
+    Shared Sub ViaMenu(mi As ToolStripMenuItem, act As Action(Of Form))
+        Dim err As Exception = Nothing, tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim d = Application.OpenForms.OfType(Of Form).LastOrDefault(Function(x) x.Modal)
+                                If d Is Nothing Then Exit Sub
+                                tm.Stop()
+                                Try
+                                    act(d)
+                                Catch ex As Exception
+                                    err = ex
+                                End Try
+                                If d.Visible Then d.Close()
+                            End Sub
+        tm.Start()
+        mi.PerformClick()
+        tm.Dispose()
+        If err IsNot Nothing Then Throw New Exception(err.Message, err)
+    End Sub
+    ' L (nH), C (pF) and R (ohm) values in circuit order, source and load included.
+    Shared Function Parts(Optional values As Boolean = True) As String
+        Return String.Join(" ", vRLC(curCirc).Where(Function(c) c.tipo = enum_RLC.L OrElse c.tipo = enum_RLC.C OrElse c.tipo = enum_RLC.R).
+                           Select(Function(c) c.tipo.ToString & If(values OrElse c.tipo = enum_RLC.R, Math.Round(c.value, 1).ToString, "")))
+    End Function
+    ' Gain in dB at fr as the analysis plots it (a sweep narrowed to fr).
+    Shared Function GainAt(fr As Double) As Double
+        Dim x = vExtras(curCirc), a = x.StartFr, b = x.StopFr
+        x.StartFr = fr : x.StopFr = fr * 1.000001
+        wd.Dsp2() : Application.DoEvents()
+        x.StartFr = a : x.StopFr = b
+        Return Gmx.Y
+    End Function
+    ' Apply inserts the ladder and one history entry; Cancel (or OK) closes as the dialog does.
+    Shared Sub Design(mi As Func(Of WinDipoles.Windipoles, ToolStripMenuItem), ladder As String, entry As String, close As String, ParamArray kv() As String)
+        Dim f = C_EstadoTests.NewForm()
+        ViaMenu(mi(f), Sub(d)
+                           Fill(d, kv)
+                           Click(d, "btnApply")
+                           Assert.Equal("R50 R50 " & ladder, Parts(ladder Like "*#*"))
+                           Assert.Equal({"Start", entry}, f.ToolStripLB1.Items.Cast(Of String).ToArray)
+                           Click(d, close)
+                           Assert.False(d.Visible)
+                       End Sub)
+        Assert.Equal(If(close = "OK_Button", "R50 R50 " & ladder, "R50 R50"), Parts())
+    End Sub
+
+    ' Butterworth N = 3 typed, F1 = 10 MHz at 3 dB: g = 1, 2, 1 at 50 ohm and 10 MHz, shunt C
+    ' first; the plotted gain at 10 MHz is -3.01 dB (less 0.04 dB for the coils' Q 200).
+    <Fact>
+    Sub Butterworth()
+        Design(Function(f) f.ButterworthToolStripMenuItem, "C318.3 L1591.5 C318.3", "Add Butterworth", "OK_Button",
+               "tbdB2", "", "tbN", "3")
+        Assert.InRange(GainAt(10000000.0), -3.07, -3.01)
+    End Sub
+
+    ' Chebyshev I, 1 dB ripple (epsilon 0.5088), 12 dB at 15 MHz (high pass: 6.667 MHz) gives
+    ' N = 3: g = 2.0236, 0.9941, 2.0236 scaled to the ripple edge the dialog computes (10.07 MHz).
+    <Theory>
+    <InlineData("C639.5 L785.3 C639.5", "rbLP", "15m")>
+    <InlineData("L390.4 C317.9 L390.4", "rbHP", "6.667m")>
+    Sub ChebyshevI(ladder As String, kind As String, fStop As String)
+        Design(Function(f) f.nmChebyshevI, ladder, "Add Chebyshev I", "btnCancel",
+               kind, "tbRipple", "0.50885", "tbF2", fStop, "tbdB2", "12")
+    End Sub
+
+    ' Chebyshev II, default specification (N = 3): shunt C, series L, shunt C; their values are
+    ' not checked (the synthesis gives no usable values, see the report).
+    <Fact>
+    Sub ChebyshevII()
+        Design(Function(f) f.ChebyshevIIToolStripMenuItem, "C L C", "Add Chebyshev II", "btnCancel")
+    End Sub
+
+    ' Cauer high pass, N = 3, 3 dB ripple at 10 MHz, stop band 15 dB at 6.667 MHz: the Chebyshev
+    ' high pass with the series C bridged by an L that resonates at the stop frequency.
+    <Fact>
+    Sub Cauer()
+        Design(Function(f) f.CauerStripMenuItem4, "L237.2 C447.9 L1272.2 L237.2", "Add Cauer", "btnCancel", "rbHP", "tbF2", "6.667m")
+    End Sub
+
+    ' Bessel, default N = 3 low pass at 10 MHz: shunt C, series L, shunt C (values not checked,
+    ' see the report).
+    <Fact>
+    Sub Bessel()
+        Design(Function(f) f.BesselToolStripMenuItem, "C L C", "Add Bessel", "btnCancel")
+    End Sub
+
+    ' 9.0 / 0.7 scales every L and C but not the source and load resistors.
+    <Fact>
+    Sub MultiplyDivide()
+        Dim f = C_EstadoTests.NewForm()
+        ViaMenu(f.ButterworthToolStripMenuItem, Sub(d) Click(d, "OK_Button"))
+        Dim before = vRLC(curCirc).Select(Function(c) c.value).ToArray
+        ViaMenu(f.MultiplydivideByToolStripMenuItem, Sub(d)
+                                                         Click(d, "btnApply")
+                                                         For i = 0 To before.Length - 1
+                                                             Dim c = vRLC(curCirc)(i)
+                                                             Assert.Equal(before(i) * If(c.tipo = enum_RLC.L OrElse c.tipo = enum_RLC.C, 9.0 / 0.7, 1), c.value, 6)
+                                                         Next
+                                                         Assert.Equal("Multiply values", f.ToolStripLB1.Items(2))
+                                                         Click(d, "btnCancel")
+                                                     End Sub)
+        Assert.Equal(before, vRLC(curCirc).Select(Function(c) c.value).ToArray)
+    End Sub
+
+    ' A formula the engine rejects (empty, malformed, not a number) changes nothing, saves no
+    ' history entry and keeps the dialog open on OK.
+    <Theory>
+    <InlineData("")>
+    <InlineData("2*(3")>
+    <InlineData("x+1")>
+    Sub MultiplyRejectsBadFormula(expr As String)
+        Dim f = C_EstadoTests.NewForm()
+        ViaMenu(f.ButterworthToolStripMenuItem, Sub(d) Click(d, "OK_Button"))
+        Dim before = Parts()
+        ViaMenu(f.MultiplydivideByToolStripMenuItem, Sub(d)
+                                                         Fill(d, "tbExpression", expr)
+                                                         Click(d, "OK_Button")
+                                                         Assert.True(d.Visible)
+                                                     End Sub)
+        Assert.Equal(before, Parts())
+        Assert.Equal(2, f.ToolStripLB1.Items.Count)
+    End Sub
+
+    ' Each kind by its own factor (R including source and load); a second Apply starts again
+    ' from the values the dialog opened with.
+    <Fact>
+    Sub MultiplyLCorR()
+        Dim f = C_EstadoTests.NewForm()
+        ViaMenu(f.ButterworthToolStripMenuItem, Sub(d) Click(d, "OK_Button"))
+        Dim before = Parts()
+        ViaMenu(f.MultiplyLCorR, Sub(d)
+                                     Fill(d, "tbMultL", "2", "tbMultC", "1/2", "tbMultR", "3")
+                                     Click(d, "btnApply")
+                                     Click(d, "btnApply")
+                                     Assert.Equal("R150 R150 C121.8 L2940.8 C294.1 L1218.2", Parts())
+                                     Click(d, "btnCancel")
+                                 End Sub)
+        Assert.Equal(before, Parts())
+    End Sub
+End Class
