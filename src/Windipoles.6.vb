@@ -186,7 +186,7 @@ Partial Public Class Windipoles
             bAnalyseError(curCirc) = True
             ' Both panels get blank white bitmaps so the new tab does not show the previous
             ' circuit's chart.
-            Dim bmp As New System.Drawing.Bitmap(panelB.Width, panelB.Height)
+            Dim bmp As New System.Drawing.Bitmap(Math.Max(1, panelB.Width), Math.Max(1, panelB.Height)) ' Mono leaves a tiled-away Z panel 0 high
             Dim g As Graphics = Graphics.FromImage(bmp)
             g.Clear(Color.White)
             panelB.BackgroundImage = bmp
