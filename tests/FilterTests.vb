@@ -55,7 +55,7 @@ Public Class FilterTests
     End Function
     ' Apply inserts the ladder and one history entry; Cancel (or OK) closes as the dialog does.
     Shared Sub Design(mi As Func(Of WinDipoles.Windipoles, ToolStripMenuItem), ladder As String, entry As String, close As String, ParamArray kv() As String)
-        Dim f = C_EstadoTests.NewForm()
+        Dim f = MainForm.Fresh()
         ViaMenu(mi(f), Sub(d)
                            Fill(d, kv)
                            Click(d, "btnApply")
@@ -110,7 +110,7 @@ Public Class FilterTests
     ' 9.0 / 0.7 scales every L and C but not the source and load resistors.
     <Fact>
     Sub MultiplyDivide()
-        Dim f = C_EstadoTests.NewForm()
+        Dim f = MainForm.Fresh()
         ViaMenu(f.ButterworthToolStripMenuItem, Sub(d) Click(d, "OK_Button"))
         Dim before = vRLC(curCirc).Select(Function(c) c.value).ToArray
         ViaMenu(f.MultiplydivideByToolStripMenuItem, Sub(d)
@@ -132,7 +132,7 @@ Public Class FilterTests
     <InlineData("2*(3")>
     <InlineData("x+1")>
     Sub MultiplyRejectsBadFormula(expr As String)
-        Dim f = C_EstadoTests.NewForm()
+        Dim f = MainForm.Fresh()
         ViaMenu(f.ButterworthToolStripMenuItem, Sub(d) Click(d, "OK_Button"))
         Dim before = Parts()
         ViaMenu(f.MultiplydivideByToolStripMenuItem, Sub(d)
@@ -148,7 +148,7 @@ Public Class FilterTests
     ' from the values the dialog opened with.
     <Fact>
     Sub MultiplyLCorR()
-        Dim f = C_EstadoTests.NewForm()
+        Dim f = MainForm.Fresh()
         ViaMenu(f.ButterworthToolStripMenuItem, Sub(d) Click(d, "OK_Button"))
         Dim before = Parts()
         ViaMenu(f.MultiplyLCorR, Sub(d)
