@@ -107,7 +107,8 @@ Public Class FilterTests
         Design(Function(f) f.BesselToolStripMenuItem, "C L C", "Add Bessel", "btnCancel")
     End Sub
 
-    ' 9.0 / 0.7 scales every L and C but not the source and load resistors.
+    ' 9.0 / 0.7 scales every L and C but not the source and load resistors (the engine rounds the
+    ' factor to 12.85714286 until a filter design turns its rounding off).
     <Fact>
     Sub MultiplyDivide()
         Dim f = MainForm.Fresh()
@@ -117,7 +118,7 @@ Public Class FilterTests
                                                          Click(d, "btnApply")
                                                          For i = 0 To before.Length - 1
                                                              Dim c = vRLC(curCirc)(i)
-                                                             Assert.Equal(before(i) * If(c.tipo = enum_RLC.L OrElse c.tipo = enum_RLC.C, 9.0 / 0.7, 1), c.value, 6)
+                                                             Assert.Equal(before(i) * If(c.tipo = enum_RLC.L OrElse c.tipo = enum_RLC.C, 9.0 / 0.7, 1), c.value, 3)
                                                          Next
                                                          Assert.Equal("Multiply values", f.ToolStripLB1.Items(2))
                                                          Click(d, "btnCancel")
