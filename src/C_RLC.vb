@@ -1449,9 +1449,9 @@ salta:
                     incrDb = Math.Abs(incrDb) * Incr
                 Else
                     If bHoriz Then
-                        Incr = CInt(IIf((pt.X <= (rctML.X + rctML.Width) / 2), -1, 1))
+                        Incr = CInt(IIf((pt.X <= rctML.X + rctML.Width / 2), -1, 1))
                     Else
-                        Incr = CInt(IIf((pt.Y <= (rctML.Y + rctML.Height) / 2), 1, -1))
+                        Incr = CInt(IIf((pt.Y <= rctML.Y + rctML.Height / 2), 1, -1))
                     End If
                     Incr = Round(Incr, 0)
                     If value > 100 Then Incr *= (10 ^ (Math.Log10(value) - 2))
