@@ -553,8 +553,8 @@ Partial Public Class Windipoles
                 Dim iNearest As Integer = 999, dist1, dist2 As Integer
                 Dim jNearest As Integer
                 For i = 0 To k - 1
-                    dist1 = C_Pt.dist(posMouse, vSelObj(i).ptLinea(0))
-                    dist2 = C_Pt.dist(posMouse, vSelObj(i).ptLinea(1))
+                    dist1 = C_Pt.dist(posMouse + CType(scroll, Size), vSelObj(i).location + CType(vSelObj(i).ptLinea(0), Size))
+                    dist2 = C_Pt.dist(posMouse + CType(scroll, Size), vSelObj(i).location + CType(vSelObj(i).ptLinea(1), Size))
                     If dist1 < iNearest Then iNearest = dist1 : jNearest = i
                     If dist2 < iNearest Then iNearest = dist2 : jNearest = i
                 Next
