@@ -40,7 +40,7 @@ Public Class EditingTests
     End Function
     Shared Function Fresh0() As WinDipoles.Windipoles
         Dim f = Fresh()
-        iMouse = 0 : cur_vRLC = Nothing : bControl = False : bShift = False
+        iMouse = 0 : cur_vRLC = Nothing : bControl = False : bShift = False : bGrfBlock = False
         vLb(0) = {} : vFr(0) = {}
         panel1.Refresh()
         Return f
@@ -122,7 +122,7 @@ Public Class EditingTests
         Click(700, 200)
         Drag(339, 149, 403, 170)
         Assert.Equal(New Point(369, 169), Start(l))
-        Dim w = SeriesR(f) Is Nothing, ob = vRLC(0).Last
+        SeriesR(f) : Dim ob = vRLC(0).Last
         Click(700, 200)
         Drag(559, 49, 559, 99)
         Assert.Equal(New Point(559, 99), ob.location)
