@@ -18,12 +18,15 @@ Module MainForm
         Return f
     End Function
 
-    ' Tab 0 back on the default circuit with a new history whose only entry is "Start".
+    ' Tab 0 back on the default circuit and data (Q, frequencies, scales) with a new history whose
+    ' only entry is "Start".
     Function Fresh() As WinDipoles.Windipoles
         Dim w = Started()
         w.TabControl1.SelectedIndex = 0 : curCirc = 0
         state(0) = Nothing
+        vExtras(0) = New C_extrasCircuito
         w.initCircuit(0)
+        w.initExtras()
         state(0) = New C_Estado(w)
         Return w
     End Function
