@@ -76,7 +76,7 @@ Public Class grafico
 
             Me.h = h
             Me.w = w
-            bmp = New Bitmap(w * xAxis, h * yAxis, Imaging.PixelFormat.Format16bppRgb565) ' bitmap de fondo
+            bmp = New Bitmap(w * xAxis, h * yAxis, Imaging.PixelFormat.Format24bppRgb) ' bitmap de fondo
 
             h *= 0.95
             Dim gr As Graphics = Graphics.FromImage(bmp)

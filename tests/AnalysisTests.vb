@@ -1,3 +1,5 @@
+Imports W = WinDipoles.Windipoles
+
 Public Class AnalysisTests
     Shared Function Part(t As enum_RLC, v As Double, x0%, y0%, x1%, y1%, Optional g% = 0, Optional t2 As enum_RLC = enum_RLC.empty) As C_RLC
         Dim a As New Point(x0, y0), b As New Point(x1, y1)
@@ -9,24 +11,24 @@ Public Class AnalysisTests
     ' The example circuit's frame: 50 ohm source (39,49)-(99,49), load port (159,49), 50 ohm load;
     ' parts go between x 99 and 159. Runs grafico.getPoints over 1-30 MHz as the panel paint does.
     Shared Function Sweep(gain As String, ParamArray user() As C_RLC) As C_Analyse
-        Windipoles.vRLC = {New C_RLC() {Part(enum_RLC.R, 50, 39, 49, 39, 109, 1), Part(enum_RLC.source, 0, 39, 109, 39, 110, 1),
+        W.vRLC = {New C_RLC() {Part(enum_RLC.R, 50, 39, 49, 39, 109, 1), Part(enum_RLC.source, 0, 39, 109, 39, 110, 1),
             Part(enum_RLC.connector, 0, 39, 49, 99, 49, 1), Part(enum_RLC.connector, 0, 159, 49, 219, 49, 2),
             Part(enum_RLC.R, 50, 219, 49, 219, 109, 2), Part(enum_RLC.ground, 0, 219, 109, 219, 119, 2)}.Concat(user).ToArray}
-        Windipoles.curCirc = 0
-        Windipoles.vMrk2 = {New C_Marker2() {}}
-        Windipoles.vExtras(0) = New C_extrasCircuito With {.yf = -90}
-        Windipoles.GainType = gain
-        Windipoles.grf = New grafico(Nothing) : Windipoles.grfB = New grafico(Nothing)
-        Windipoles.grf.setParameters(True, 1000000.0, 30000000.0, 10, -90, 1, 1, 1, 0, False)
-        Windipoles.grfB.setParameters(True, 1000000.0, 30000000.0, 0, 200, 1, 1, 1, 1, False)
-        Windipoles.grf.getBackground(600, 400) : Windipoles.grfB.getBackground(600, 400)
-        Return Windipoles.grf.getPoints(New C_Analyse)
+        W.curCirc = 0
+        W.vMrk2 = {New C_Marker2() {}}
+        W.vExtras = {New C_extrasCircuito With {.yf = -90}}
+        W.GainType = gain
+        W.grf = New grafico(Nothing) : W.grfB = New grafico(Nothing)
+        W.grf.setParameters(True, 1000000.0, 30000000.0, 10, -90, 1, 1, 1, 0, False)
+        W.grfB.setParameters(True, 1000000.0, 30000000.0, 0, 200, 1, 1, 1, 1, False)
+        W.grf.getBackground(600, 400) : W.grfB.getBackground(600, 400)
+        Return W.grf.getPoints(New C_Analyse)
     End Function
     Shared Function Zin() As Double
-        Return Windipoles.ZinMx.Y * Windipoles.grfB.ytg2 + Windipoles.grfB.ya2
+        Return W.ZinMx.Y * W.grfB.ytg2 + W.grfB.ya2
     End Function
     Shared Function Zout() As Double
-        Return Windipoles.ZoutMx.Y * Windipoles.grfB.ytg2 + Windipoles.grfB.ya2
+        Return W.ZoutMx.Y * W.grfB.ytg2 + W.grfB.ya2
     End Function
 
     ' 50 ohm source, series 100 ohm, 50 ohm load: gain and return loss -6.02 dB, Zin = Zout = 150.
@@ -35,9 +37,9 @@ Public Class AnalysisTests
     <InlineData("P")>
     Sub SeriesR(gain As String)
         Sweep(gain, Part(enum_RLC.R, 100, 99, 49, 159, 49))
-        Assert.Equal(-6.0206, Windipoles.Gmn.Y, 3)
-        Assert.Equal(-6.0206, Windipoles.Gmx.Y, 3)
-        Assert.Equal(-6.0206, Windipoles.RLmn.Y, 3)
+        Assert.Equal(-6.0206, W.Gmn.Y, 3)
+        Assert.Equal(-6.0206, W.Gmx.Y, 3)
+        Assert.Equal(-6.0206, W.RLmn.Y, 3)
         Assert.Equal(150, Zin(), 3)
         Assert.Equal(150, Zout(), 3)
     End Sub
@@ -48,10 +50,10 @@ Public Class AnalysisTests
         Dim L = Part(enum_RLC.L, 1000, 99, 49, 159, 49) : L.Q = 200
         Dim oA = Sweep("V", L)
         For Each m In {oA.mrkG, oA.mrk}
-            Dim x = 2 * Math.PI * Windipoles.ptFr(m.fr - Windipoles.grf.xLeft) * 0.000001
+            Dim x = 2 * Math.PI * W.ptFr(m.fr - W.grf.xLeft) * 0.000001
             Assert.Equal(20 * Math.Log10(100 / Math.Sqrt((100 + x / 200) ^ 2 + x * x)), m.dbG, 6)
         Next
-        Assert.InRange(Windipoles.ptFr(oA.mrk.fr - Windipoles.grf.xLeft), 29000000.0, 30000000.0)
+        Assert.InRange(W.ptFr(oA.mrk.fr - W.grf.xLeft), 29000000.0, 30000000.0)
     End Sub
 
     ' Ideal 1:2 transformer: the 50 ohm load is seen as 12.5 ohm, the source as 200 ohm.
@@ -62,7 +64,7 @@ Public Class AnalysisTests
         Sweep("V", t, Part(enum_RLC.ground, 0, 99, 109, 99, 119), Part(enum_RLC.ground, 0, 159, 109, 159, 119))
         Assert.Equal(12.5, Zin(), 3)
         Assert.Equal(200, Zout(), 3)
-        Assert.Equal(20 * Math.Log10(0.8), Windipoles.Gmx.Y, 4)
+        Assert.Equal(20 * Math.Log10(0.8), W.Gmx.Y, 4)
     End Sub
 
     ' Matched through line from a Touchstone table: 0 dB, 50 ohm. Cascaded before a coupler, whose
@@ -82,13 +84,13 @@ Public Class AnalysisTests
                        Return l
                    End Function
         Sweep("V", thru(99, 49), gnd(99, 109), gnd(159, 109))
-        Assert.Equal(0, Windipoles.Gmn.Y, 5)
+        Assert.Equal(0, W.Gmn.Y, 5)
         Assert.Equal(50, Zin(), 3)
         Sweep("V", link(99, 49), gnd(99, 109), gnd(159, 109))
-        Dim alone = Windipoles.Gmx.Y
+        Dim alone = W.Gmx.Y
         Sweep("V", Part(enum_RLC.connector, 0, 99, 49, 99, 189), thru(99, 189), link(159, 189),
               Part(enum_RLC.connector, 0, 219, 49, 219, 189), gnd(99, 249), gnd(159, 249), gnd(219, 249))
-        Assert.Equal(alone, Windipoles.Gmx.Y, 4)
+        Assert.Equal(alone, W.Gmx.Y, 4)
     End Sub
 
     ' Nothing between source and load: no short-circuit current, so Zout falls back to the source
@@ -97,7 +99,7 @@ Public Class AnalysisTests
     Sub NoSourceConnected()
         Dim oA = Sweep("V")
         Assert.Equal(50, Zout(), 3)
-        Assert.Equal(-90, Windipoles.RLmn.Y, 6)
+        Assert.Equal(-90, W.RLmn.Y, 6)
         Assert.Equal(-90, oA.mrk.dbG, 6)
     End Sub
 End Class
