@@ -348,12 +348,12 @@ Partial Public Class Windipoles
 
             C_Pt.recrearC_Pt()
             dlg_LC.populateCb()
-            ' Slot 0 holds the coil ID and slot 1 the capacitor ID. This is the pair that selectLC
-            ' receives.
-            dlg_LC.res.id_RLC(0) = ID_L
-            dlg_LC.res.id_RLC(1) = ID_C
+            ' Slot 0 holds the capacitor ID and slot 1 the coil ID, the order Calc. Freq. reads.
+            ' selectLC gets a copy, since it reorders its array to coil first.
+            dlg_LC.res.id_RLC(0) = ID_C
+            dlg_LC.res.id_RLC(1) = ID_L
 
-            dlg_LC.selectLC(dlg_LC.res.id_RLC)
+            dlg_LC.selectLC({ID_L, ID_C})
             dlg_LC.btnFres_Click(dlg_LC.btnFres, Nothing)
             If True Then
                 dlg_LC.dblClick2()
