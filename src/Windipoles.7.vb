@@ -150,7 +150,7 @@ Partial Public Class Windipoles
                     iWheelA(index) = iWheelA(CirToKeep)
                     iWheelB(index) = iWheelB(CirToKeep)
                     oldCircuit(index) = oldCircuit(CirToKeep)
-                    vMrk2(index) = vMrk2(CirToKeep)
+                    vMrk2(index) = If(CirToKeep < vMrk2.Length, vMrk2(CirToKeep), New C_Marker2() {}) ' a File > New tab has no marker list
                     pnlMrk(index) = pnlMrk(CirToKeep)
                     pnlMrkB(index) = pnlMrkB(CirToKeep)
                     If CirToKeep < vBLSelIndex.Length Then vBLSelIndex(index) = vBLSelIndex(CirToKeep)
@@ -180,6 +180,9 @@ Partial Public Class Windipoles
                     ReDim Preserve pnlMrkB(index)
                     ReDim Preserve oldCircuit(index)
                     ReDim Preserve vMrk2(index)
+                    ' Tab 0 may have been on show already (no SelectedIndexChanged), so the Edit history
+                    ' list is refreshed here to the kept tab's entries.
+                    BLSelIndex = BLSelIndex
             End Select
             DSP()
         Catch ex As Exception
