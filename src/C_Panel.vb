@@ -888,9 +888,9 @@ L0:
                 MsgBox("Error while parsing.")
             End Try
         Else
-            ' With no marker section the current circuit gets an empty marker list; ReDim Preserve
-            ' leaves the outer array with exactly curCirc + 1 entries.
-            ReDim Preserve vMrk2(curCirc)
+            ' With no marker section the current circuit gets an empty marker list; the outer array
+            ' only grows, so the marker lists of later tabs stay.
+            If curCirc >= vMrk2.Length Then ReDim Preserve vMrk2(curCirc)
             ReDim Preserve vMrk2(curCirc)(-1)
 
         End If

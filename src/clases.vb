@@ -166,8 +166,8 @@ Public Class C_Marker2
         ' Empties this circuit's marker list before it is refilled, so markers already loaded for
         ' the circuit are replaced, not appended to.
         ReDim Preserve vMrk2(curCirc)(-1)
-        ReDim Preserve pnlMrk(curCirc)
-        ReDim Preserve pnlMrkB(curCirc)
+        If curCirc >= pnlMrk.Length Then ReDim Preserve pnlMrk(curCirc)
+        If curCirc >= pnlMrkB.Length Then ReDim Preserve pnlMrkB(curCirc)
         Dim il2 As Integer = 0
         For il = 0 To lstSmk2.Length - 1
             ReDim Preserve vMrk2(curCirc)(il2)
