@@ -154,7 +154,7 @@ Partial Public Class Windipoles
                             Return DialogResult.Cancel
                         ElseIf RetVal = DialogResult.Yes OrElse RetVal = DialogResult.OK Then
                             If numFile >= 0 Then
-                                SaveAs(False)
+                                SaveAs(fileName(idx) = "") ' a tab never saved has no name to write to
                             Else
                                 SaveAs(True)
                             End If
