@@ -30,6 +30,10 @@ Public Class FileAndLabelTests
     Shared Sub Click(d As Form, text As String)
         All(d).OfType(Of Button).First(Function(b) b.Text = text).PerformClick()
     End Sub
+    Shared Sub SaveIn(d As Form, p As String)
+        All(d).OfType(Of ComboBox).First(Function(c) c.Text = "").Text = p
+        Click(d, "Save")
+    End Sub
     Shared Property RecentFiles(f As WinDipoles.Windipoles) As String()
         Get
             Return W.GetField("recentFiles", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
@@ -122,10 +126,7 @@ Public Class FileAndLabelTests
         Dim f = NewTab(), p = Tmp("save.wdp"), i = curCirc
         Handler("mnLCparallel_Click", f.mnLCparallel)
         IO.File.Delete(p)
-        Using OnDialog(Sub(d)
-                           All(d).OfType(Of ComboBox).First(Function(c) c.Text = "").Text = p
-                           Click(d, "Save")
-                       End Sub)
+        Using OnDialog(Sub(d) SaveIn(d, p))
             Handler("SaveToolStripMenuItem_Click", f.SaveToolStripMenuItem)
         End Using
         Dim s = f.aStrCircuito()
@@ -163,6 +164,22 @@ Public Class FileAndLabelTests
         Assert.Single(vLb(0))
         Assert.Equal({1, 1}, {vRLC.Length, state.Length})
         Assert.Equal({"Start", "Add label"}, f.ToolStripLB1.Items.Cast(Of String))
+    End Sub
+
+    ' Yes to saving a changed tab that was never saved asks for a file name before the tab goes.
+    <Fact>
+    Sub Closing_a_changed_new_tab_with_Yes_saves_it_under_a_name_asked_for()
+        Dim f = NewTab(), p = Tmp("closed.wdp"), n = f.TabControl1.TabCount
+        Handler("AddTextLableToolStripMenuItem_Click", f.AddTextLableToolStripMenuItem)
+        Dim s = f.aStrCircuito()
+        IO.File.Delete(p)
+        Using OnDialog(Sub(d)
+                           If d.Text = "Save As" Then SaveIn(d, p) Else d.DialogResult = DialogResult.Yes
+                       End Sub)
+            Handler("TabContext_MouseClick", f.CloseToolStripMenuItem)
+        End Using
+        Assert.Equal(n - 1, f.TabControl1.TabCount)
+        Assert.Equal(s, IO.File.ReadAllText(p))
     End Sub
 
     <Fact>
