@@ -11,14 +11,14 @@ Public Class AnalysisTests
     ' The example circuit's frame: 50 ohm source (39,49)-(99,49), load port (159,49), 50 ohm load;
     ' parts go between x 99 and 159. Runs grafico.getPoints over 1-30 MHz as the panel paint does.
     Shared Function Sweep(gain As String, ParamArray user() As C_RLC) As C_Analyse
-        W.vRLC = {New C_RLC() {Part(enum_RLC.R, 50, 39, 49, 39, 109, 1), Part(enum_RLC.source, 0, 39, 109, 39, 110, 1),
+        Dim f = MainForm.Fresh()
+        W.vRLC(0) = {Part(enum_RLC.R, 50, 39, 49, 39, 109, 1), Part(enum_RLC.source, 0, 39, 109, 39, 110, 1),
             Part(enum_RLC.connector, 0, 39, 49, 99, 49, 1), Part(enum_RLC.connector, 0, 159, 49, 219, 49, 2),
-            Part(enum_RLC.R, 50, 219, 49, 219, 109, 2), Part(enum_RLC.ground, 0, 219, 109, 219, 119, 2)}.Concat(user).ToArray}
-        W.curCirc = 0
-        W.vMrk2 = {New C_Marker2() {}}
-        W.vExtras = {New C_extrasCircuito With {.yf = -90}}
-        W.GainType = gain
-        W.grf = New grafico(Nothing) : W.grfB = New grafico(Nothing)
+            Part(enum_RLC.R, 50, 219, 49, 219, 109, 2), Part(enum_RLC.ground, 0, 219, 109, 219, 119, 2)}.Concat(user).ToArray
+        W.vMrk2(0) = {}
+        W.vExtras(0).yf = -90
+        f.mnGain.SelectedIndex = If(gain = "P", 0, 1)
+        W.grf = New grafico(f) : W.grfB = New grafico(f)
         W.grf.setParameters(True, 1000000.0, 30000000.0, 10, -90, 1, 1, 1, 0, False)
         W.grfB.setParameters(True, 1000000.0, 30000000.0, 0, 200, 1, 1, 1, 1, False)
         W.grf.getBackground(600, 400) : W.grfB.getBackground(600, 400)

@@ -27,6 +27,7 @@ Module MainForm
         vExtras(0) = New C_extrasCircuito
         w.initCircuit(0)
         w.initExtras()
+        w.mnGain.SelectedIndex = 0
         state(0) = New C_Estado(w)
         Return w
     End Function
