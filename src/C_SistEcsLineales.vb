@@ -212,7 +212,7 @@ Public Class C_SistEcsLineales
                     ' busca elemento maxabs(A(r,s) r,s>=k
                     Dim r = k, s = k
                     Dim maxel = valsf2(rows1Cpy(r))(cols1Cpy(s)).opNorm
-                    For m = k + 1 To valsep2.Length - 1
+                    For m = k To valsep2.Length - 1
                         For l = k To valsep2.Length - 1
                             If maxel <
                             valsf2(rows1Cpy(m))(cols1Cpy(l)).opNorm Then
