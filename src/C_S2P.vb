@@ -152,14 +152,14 @@ Public Class C_S2P
                         For k = i To i + 2
                             str4P += " " & vLines(k)
                         Next
-                        i = i + 3
+                        i = i + 2
                         vToken = Regex.Split(Trim(UCase(str4P)), "\s+")
                     ElseIf tipo2 = enum_RLC.s4p Then
                         Dim str4P As String = ""
                         For k = i To i + 3
                             str4P += " " & vLines(k)
                         Next
-                        i = i + 2
+                        i = i + 3
                         vToken = Regex.Split(Trim(UCase(str4P)), "\s+")
                     End If
 
@@ -173,17 +173,15 @@ Public Class C_S2P
                         vToken2 = Regex.Split(Trim(vData(0)), "\s+")
                         If tipo2 = enum_RLC.s3p Then
                             Dim str4P As String = ""
-                            For k = i To i + 2
+                            For k = i + 1 To Math.Min(i + 3, vLines.Length - 1)
                                 str4P += " " & vLines(k)
                             Next
-                            i = i + 3
                             vToken2 = Regex.Split(Trim(UCase(str4P)), "\s+")
                         ElseIf tipo2 = enum_RLC.s4p Then
                             Dim str4P As String = ""
-                            For k = i To i + 3
+                            For k = i + 1 To Math.Min(i + 4, vLines.Length - 1)
                                 str4P += " " & vLines(k)
                             Next
-                            i = i + 2
                             vToken2 = Regex.Split(Trim(UCase(str4P)), "\s+")
                         End If
                     End If
@@ -374,7 +372,7 @@ Public Class C_S2P
                 stream_reader.Close()
                 file_stream.Close()
                 Me.filePath = ofd.FileName
-                Dim vP_ As String() = Split(filePath, "\")
+                Dim vP_ As String() = Split(filePath, IO.Path.DirectorySeparatorChar)
                 Me.nomFile = vP_(vP_.Length - 1)
 
                 ofd.FileName = actualFilePath
