@@ -1036,6 +1036,8 @@ salta:
                     value1 = lastRvalue
                 ElseIf tipo = enum_RLC.L Then
                     value1 = lastLvalue
+                ElseIf tipo = enum_RLC.link Then
+                    value1 = 1
                 End If
             End If
             Return value1
