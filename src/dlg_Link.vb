@@ -29,6 +29,7 @@ Public Class dlg_Link
     Public k As Double = 1
     Public pare As C_Link = Nothing
     Private rlcC As C_RLC = Nothing
+    Private iniHist As Integer
 
     Public Sub New()
         ' Llamada necesaria para el diseñador.
@@ -50,9 +51,10 @@ Public Class dlg_Link
         With Windipoles.wd
             Windipoles.wd.HistorialToolStripMenuItem_DropDownOpening(Nothing, Nothing)
             Dim i As Integer = .ToolStripLB1.Items.Count - 1
-            If i > 0 Then
-                ' With two or more history entries, the selection moves to the second-to-last.
-                Windipoles.BLSelIndex = i - 1
+            If i > iniHist Then
+                ' Entries the dialog's edits added are left: the history goes back to the entry
+                ' current when it was shown.
+                Windipoles.BLSelIndex = iniHist
             End If
             .DSP()
         End With
@@ -61,6 +63,7 @@ Public Class dlg_Link
         Me.Close()
     End Sub
     Public Sub dlgFrResonancia_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        If sender IsNot Nothing Then iniHist = Windipoles.BLSelIndex
         vC = C_RLC.getID_tipo(enum_RLC.C)
         ' vC and vID_C share indexes with the cbCapacitance items because all are filled in one
         ' loop. Items are only appended, never cleared, so a later call with a sender would add
