@@ -58,7 +58,7 @@ Public Class grafico
         Me.xAxis = xAxis
         Me.yAxis = yAxis
         Me.tipo = tipo
-        blog = bLog
+        Me.blog = bLog
         ReDim YVectorOldFn(0)(-1)
         ReDim YVectorOldFn(1)(-1)
 
