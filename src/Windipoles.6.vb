@@ -497,7 +497,7 @@ Partial Public Class Windipoles
     Public Sub ToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles btnRedraw.Click, ToolStripMenuItem2.Click
         If panelA Is Nothing Then Exit Sub
         ' Discards view changes made since the last load or range edit.
-        vExtras(curCirc) = vExtrasOrig(curCirc)
+        vExtras(curCirc) = C_extrasCircuito.Parse(vExtrasOrig(curCirc).aStr)
         panelA.setBackground(True)
 
         DSP()
