@@ -544,6 +544,7 @@ Partial Public Class Windipoles
         If e.KeyCode <> Keys.Enter Then Return
         ' The parsed value is written straight into the shared mxdB before any range checks.
         If Not Double.TryParse(CStr(sender.text), mxdB) Then Return
+        mndB = vExtras(curCirc).yf
         If mxdB < -1000 Then mxdB = -1000
         If mxdB > 100 Then mxdB = 100
         ' The limits are clamped to -1000..100. If the maximum is not above the minimum, both
@@ -562,6 +563,7 @@ Partial Public Class Windipoles
     Private Sub MndBToolStripMenuItem_KeyDown(sender As Object, e As KeyEventArgs) Handles MndBToolStripMenuItem.KeyDown
         If e.KeyCode <> Keys.Enter Then Return
         If Not Double.TryParse(CStr(sender.text), mndB) Then Return
+        mxdB = vExtras(curCirc).yi
         If mndB < -1000 Then mndB = -1000
         If mndB > 100 Then mndB = 100
         If mxdB <= mndB Then mxdB = 10 : mndB = -120
