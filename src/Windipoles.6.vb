@@ -346,6 +346,7 @@ Partial Public Class Windipoles
         Try
             If OrientHorizontalyMenuItem.Checked Then
                 SplitContainer2.Orientation = Orientation.Horizontal
+                SplitContainer2.SplitterDistance = SplitContainer2.Height \ 2
                 ' The length check covers calls made before the per-tab arrays include the current
                 ' tab.
                 If curCirc < vExtras.Length Then
@@ -354,6 +355,7 @@ Partial Public Class Windipoles
 
             Else
                 SplitContainer2.Orientation = Orientation.Vertical
+                SplitContainer2.SplitterDistance = SplitContainer2.Width \ 2
                 If curCirc < vExtras.Length Then
                     vExtras(curCirc).Orientacion = Orientation.Vertical
                 End If
