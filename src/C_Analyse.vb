@@ -23,7 +23,7 @@ Public Class C_Analyse
     Public I_src As New ComplexOld(0)
     Public I_out_ShortCut As New ComplexOld(0)
     Public yMin As Double
-    Public mrk As New C_AnalyseMrk With {.ymax = 0}        'lowest gain
+    Public mrk As New C_AnalyseMrk With {.ymax = 1000}     'lowest gain
     Public mrkG As New C_AnalyseMrk With {.ymax = -1000}   'highest gain
     ''' <summary>
     ''' Source group (0) and load group (1) alone, EMF shorted, 1 A into their port: the port

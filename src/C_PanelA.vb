@@ -385,10 +385,10 @@ Public Class C_PanelA
                 txt &= vbCrLf
                 e.Graphics.DrawString(txt, fnt, Brushes.Black, grf.xRight + 3, _
                                    grf.yTop + 20)
-                ' Reset once the readout has been drawn; -1000 and 0 are the starting values
+                ' Reset once the readout has been drawn; -1000 and 1000 are the starting values
                 ' before the next pass.
                 oA(curCirc).mrkG.ymax = -1000
-                oA(curCirc).mrk.ymax = 0
+                oA(curCirc).mrk.ymax = 1000
                 curCirc = circAux
                 ' Rounds to the nearest multiple of 10, so -23 becomes -20.
                 If minRetLoss <= 10 AndAlso Math.Abs(minRetLoss - vExtras(curCirc).yf) > 10 Then
