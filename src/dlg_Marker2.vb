@@ -241,7 +241,8 @@ Public Class dlg_Marker2
                 Dim c As DataGridViewCell = DataGridView1.Item(col, row)
                 ' Replaces the typed text with the normalised form, and FrFrom receives the Hz
                 ' value.
-                c.Value = getFr2(dt, vcb(row).FrFrom)
+                ' Written only when it differs: Mono raises CellValueChanged for an equal value too.
+                Dim v = getFr2(dt, vcb(row).FrFrom) : If Not v.Equals(c.Value) Then c.Value = v
             Catch ex As Exception
 
             End Try
