@@ -31,10 +31,10 @@ Partial Public Class Windipoles
             If Len(Me.Name) = 0 Then Return ""
             ' Blanks the last segment and keeps the trailing backslash. "C:\dir\net.rlc" gives
             ' "C:\dir\", and a bare name gives "".
-            Dim elem() As String = Split(fileName2, "\")
+            Dim elem() As String = Split(fileName2, IO.Path.DirectorySeparatorChar)
             If elem.Length <> 0 Then
                 elem(elem.Length - 1) = ""
-                fileName2 = Join(elem, "\")
+                fileName2 = Join(elem, IO.Path.DirectorySeparatorChar)
             End If
         Catch ex As Exception
         End Try
