@@ -21,25 +21,6 @@ Public Class FilterTests
             End If
         Loop
     End Sub
-    ' Clicks the menu item; act gets the modal dialog it opens, which is closed afterwards.
-    Shared Sub ViaMenu(mi As ToolStripMenuItem, act As Action(Of Form))
-        Dim err As Exception = Nothing, tm As New Timer With {.Interval = 50}
-        AddHandler tm.Tick, Sub()
-                                Dim d = Application.OpenForms.OfType(Of Form).LastOrDefault(Function(x) x.Modal)
-                                If d Is Nothing Then Exit Sub
-                                tm.Stop()
-                                Try
-                                    act(d)
-                                Catch ex As Exception
-                                    err = ex
-                                End Try
-                                If d.Visible Then d.Close()
-                            End Sub
-        tm.Start()
-        mi.PerformClick()
-        tm.Dispose()
-        If err IsNot Nothing Then Throw New Exception(err.Message, err)
-    End Sub
     ' L (nH), C (pF) and R (ohm) values in circuit order, source and load included.
     Shared Function Parts(Optional values As Boolean = True) As String
         Return String.Join(" ", vRLC(curCirc).Where(Function(c) c.tipo = enum_RLC.L OrElse c.tipo = enum_RLC.C OrElse c.tipo = enum_RLC.R).

@@ -31,6 +31,37 @@ Module MainForm
         Return w
     End Function
 
+    ' Runs start, which opens modal dialogs one after another (ShowDialog, MsgBox, InputBox, file
+    ' dialogs): a timer tick posts each new one to the next act, run from the dialog's own message
+    ' loop (so an act may open a further dialog), and closes it if the act left it open; a dialog
+    ' beyond the acts is closed and fails the test.
+    Sub Modal(start As Action, ParamArray acts() As Action(Of Form))
+        Dim err As Exception = Nothing, n = 0, last As Form = Nothing, tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim d = Application.OpenForms.OfType(Of Form).LastOrDefault(Function(x) x.Modal AndAlso x.Visible)
+                                If d Is Nothing OrElse d Is last Then Exit Sub
+                                last = d : n += 1
+                                Dim k = n
+                                d.BeginInvoke(Sub()
+                                                  Try
+                                                      If k > acts.Length Then Throw New Exception("unexpected dialog " & d.Text)
+                                                      acts(k - 1)(d)
+                                                  Catch ex As Exception
+                                                      If err Is Nothing Then err = ex
+                                                  End Try
+                                                  If d.Visible Then d.Close()
+                                              End Sub)
+                            End Sub
+        tm.Start()
+        start()
+        tm.Dispose()
+        If err IsNot Nothing Then Throw New Exception(err.Message, err)
+    End Sub
+    ' Clicks the menu item; the acts get the modal dialogs it opens.
+    Sub ViaMenu(mi As ToolStripItem, ParamArray acts() As Action(Of Form))
+        Modal(AddressOf mi.PerformClick, acts)
+    End Sub
+
     ' A handler of the form called as its menu item or key would call it.
     Sub Handler(name As String, Optional sender As Object = Nothing, Optional e As EventArgs = Nothing)
         GetType(WinDipoles.Windipoles).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance) _
