@@ -282,6 +282,7 @@ Partial Public Class Windipoles
     End Sub
     Private Sub SplitContainer2_Resize(sender As Object, e As EventArgs) Handles SplitContainer2.Resize
         If panelA Is Nothing Then Exit Sub
+        DSP()
     End Sub
 
     Private Sub SplitContainer1_SplitterMoved(sender As Object, e As SplitterEventArgs) Handles SplitContainer1.SplitterMoved
