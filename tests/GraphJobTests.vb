@@ -113,7 +113,8 @@ Public Class GraphJobTests
     End Sub
 
     ' Job 22: the example circuit (series 100 ohm) and View ▸ Redraw: gain and return loss -6.02 dB
-    ' in both gain modes, also in the |G|max / |G|min read-out; Zin = Zout = 150 ohm.
+    ' in both gain modes, also in the |G|max / |G|min read-out; Zin = Zout = 150 ohm. A wider
+    ' window redraws the gain graph at its new size.
     <Fact>
     Sub Analyse_and_plot()
         Dim f = Series(enum_RLC.R, 100)
@@ -123,6 +124,10 @@ Public Class GraphJobTests
             Assert.Equal({-6.0206, -6.0206, -6.0206}, {oA(0).mrkG.dbG, oA(0).mrk.dbG, RLmn.Y}.Select(Function(x) Math.Round(x, 4)))
             Assert.Equal(150, A.Zin(), 1) : Assert.Equal(150, A.Zout(), 1)
         Next
+        f.Width += 40
+        For i = 1 To 10 : Application.DoEvents() : Threading.Thread.Sleep(20) : Next
+        Assert.Equal(f.SplitContainer2.Panel1.Size, panelA.Size)
+        f.Width -= 40
     End Sub
     ' A block not wired yet (a floating, singular part of the system) leaves the curves as they are.
     <Fact>
