@@ -157,7 +157,7 @@ Public Class C_PanelB : Inherits Panel
                 If bDspZin Then e.Graphics.DrawLines(p, oA(i).selRet.ptsZsrc)
                 If bDspZout Then e.Graphics.DrawLines(g, oA(i).selRet.ptsZload)
                 e.Graphics.Restore(gs)
-                If Not bdspMrk Then Exit For
+                If Not bDspMrkB Then Exit For
                 ' Legend text and height are rebuilt from scratch. Each entry adds 15 px to a 5 px
                 ' start, so 3 entries give 50 px.
                 pnlMrk.Height = 1
