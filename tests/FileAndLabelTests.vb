@@ -174,7 +174,8 @@ Public Class FileAndLabelTests
         Dim s = f.aStrCircuito()
         IO.File.Delete(p)
         Using OnDialog(Sub(d)
-                           If d.Text = "Save As" Then SaveIn(d, p) Else d.DialogResult = DialogResult.Yes
+                           ' The file dialog keeps the title a Save Image gave it ("Save as image").
+                           If d.Text Like "Save*" Then SaveIn(d, p) Else d.DialogResult = DialogResult.Yes
                        End Sub)
             Handler("TabContext_MouseClick", f.CloseToolStripMenuItem)
         End Using
