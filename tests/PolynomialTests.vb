@@ -1,25 +1,17 @@
 Public Class PolynomialTests
-    ' dlg_design_Chebyshev_2 lines 711-739 for N = 2, ε = 1. By hand: zeros ±j√2 (twice), so
+    ' The zero and pole products of dlg_design_Chebyshev_2 (lines 711-739) for N = 2, ε = 1. By hand: zeros ±j√2 (twice), so
     ' Nume = (s²+2)²; poles ±a ± jb with a² = sinh²β/2, b² = cosh²β/2, so Den = s⁴ + 2(b²−a²)s² +
     ' (a²+b²)² = s⁴ + s² + (cosh 2β)²/4 = s⁴ + s² + 0.5 (cosh 2β = cosh asinh 1 = √2).
     <Fact>
     Public Sub Chebyshev2ZeroAndPoleProducts()
-        Dim N As Integer = 2, epsilon As Double = 1
-        Dim Beta As Complex = Complex.opASinH(New Complex(1 / epsilon)) / New Complex(N)
-        Dim arrH(2 * N - 1) As Complex, arrS(2 * N - 1) As Complex
-        Dim Poli_s As Polynomial = Polynomial.GetPolyomial("s")
-        Dim Nume As New Polynomial(1), Den As New Polynomial(1)
-        For i As Integer = 1 To N
-            Dim Num As New Complex(Math.PI * (2 * i - 1) / (2 * N))
-            arrS(2 * i - 2) = Complex.one / (-Complex.i * Complex.opCos(Num))
-            arrS(2 * i - 1) = -arrS(2 * i - 2)
-            Nume *= (Poli_s - New Polynomial(arrS(2 * i - 1))) * (Poli_s - New Polynomial(arrS(2 * i - 2)))
-            arrH(2 * i - 2) = Complex.opSinH(Beta) * Complex.opSin(Num)
-            arrH(2 * i - 1) = -arrH(2 * i - 2)
-            Dim aTerm As Complex = Complex.i * Complex.opCosH(Beta) * Complex.opCos(Num)
-            arrH(2 * i - 2) += aTerm
-            arrH(2 * i - 1) += aTerm
-            Den *= (Poli_s - New Polynomial(arrH(2 * i - 2))) * (Poli_s - New Polynomial(arrH(2 * i - 1)))
+        Dim s As Polynomial = Polynomial.GetPolyomial("s"), c45 As Double = Math.Cos(Math.PI / 4)
+        Dim Beta As Complex = Complex.opASinH(New Complex(1)) / New Complex(2)
+        Dim z As Complex = Complex.one / (-Complex.i * Complex.opCos(New Complex(Math.PI / 4)))
+        Dim a As Complex = Complex.opSinH(Beta) * c45, b As Complex = Complex.i * Complex.opCosH(Beta) * c45
+        Dim Nume As Polynomial = ((s - New Polynomial(z)) * (s + New Polynomial(z))) ^ New Polynomial(2.0)
+        Dim Den As New Polynomial(1)
+        For Each p As Complex In {a + b, -a + b, a - b, -a - b}
+            Den *= s - New Polynomial(p)
         Next
         Nume.Round()
         Den.Round()
@@ -29,13 +21,9 @@ Public Class PolynomialTests
     ' dlg_Bessel lines 607-636 for N = 3: q = 15 + 15s + 6s² + s³, then (q + s³)/(q − s³).
     <Fact>
     Public Sub BesselPolynomialAndSplit()
-        Dim N As Integer = 3, sBessel As String = ""
-        For i As Integer = 0 To N
-            If i Then sBessel &= "+"
-            sBessel &= "(2*N-K)!*s^K/(2^(N-K)*K!*(N-K)!)"
-            sBessel = Replace(sBessel, "K", i.ToString)
-        Next
-        sBessel = Replace(Replace(Replace(sBessel, "N", N.ToString), "0!", "1"), "1!", "1")
+        ' The text dlg_Bessel builds for N = 3 (0! and 1! already written as 1).
+        Dim sBessel As String = "(2*3-0)!*s^0/(2^(3-0)*1*(3-0)!)+(2*3-1)!*s^1/(2^(3-1)*1*(3-1)!)+" &
+            "(2*3-2)!*s^2/(2^(3-2)*2!*(3-2)!)+(2*3-3)!*s^3/(2^(3-3)*3!*(3-3)!)"
         Dim q As Polynomial = Polynomial.parsePolynomial(sBessel)
         q.Round()
         Assert.Equal("s^3+6*s^2+15*s+15", q.toStringPoly)
