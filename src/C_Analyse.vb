@@ -254,6 +254,13 @@ Public Class C_Analyse
                     End If
             End Select
         Next
+        ' With both ports on one node the source port gets an unknown of its own, equal to the
+        ' node's voltage: grafico.getPoints negates the source-port value in place.
+        Dim rSrc = rw(port(1))
+        If grp = 0 AndAlso port(1) = port(2) Then
+            rSrc = slot(-2, varIDs.V1)
+            add(rSrc, rSrc, "1", False) : add(rSrc, vc(port(1)), "1", True)
+        End If
         Dim nEq = ids.Count
         r.A = New RPN(nEq - 1, nEq - 1) {} : r.b = New RPN(nEq - 1) {}
         For i = 0 To nEq - 1
@@ -263,7 +270,7 @@ Public Class C_Analyse
             If rhs(i) IsNot Nothing Then r.b(i) = RPN.parse(rhs(i), True)
         Next
         r.nomVars = ids.ToArray : r.vVars = kinds.ToArray : r.nEqs = nEq
-        r.nomVSrc = ids(rw(port(1)))
+        r.nomVSrc = ids(rSrc)
         r.nomVLd = ids(rw(port(If(grp > 0, grp, 2))))
         Return r
     End Function

@@ -126,6 +126,7 @@ Public Class C_PanelB : Inherits Panel
             If BackgroundImage Is Nothing Then setBackground()
             Dim crc, i, t As Integer
             crc = curCirc
+            txtMrk = ""
             For t = 0 To oA.Length - 1
                 If t >= iOverlap.Length Then Exit For
                 ' A positive iOverlap entry marks circuit t as overlaid. The current circuit is

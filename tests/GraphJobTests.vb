@@ -129,6 +129,16 @@ Public Class GraphJobTests
         Assert.Equal(f.SplitContainer2.Panel1.Size, panelA.Size)
         f.Width -= 40
     End Sub
+    ' A wire joins the ports and 100 pF goes to ground at the load: at 10 MHz the load voltage
+    ' lags by 8.9°, drawn as 180 + 8.9; gain stays 20·log10 of 2·|Zp/(50 + Zp)|.
+    <Fact>
+    Sub Phase_with_ports_on_one_node()
+        Dim f = Series(enum_RLC.connector, 0)
+        f.nouRLC({New Point(159, 49), Point.Empty}, enum_RLC.C, False, False).value = 100
+        Dim Zp = 1 / (1 / 50 + Numerics.Complex.ImaginaryOne * 2 * Math.PI * 0.001), v = Zp / (50 + Zp)
+        Assert.Equal(20 * Math.Log10(2 * v.Magnitude), T.GainAt(10000000.0), 3)
+        Assert.Equal(180 - v.Phase * 180 / Math.PI, Phmx.Y, 0)
+    End Sub
     ' A block not wired yet (a floating, singular part of the system) leaves the curves as they are.
     <Fact>
     Sub Unwired_block_changes_nothing()
@@ -187,21 +197,24 @@ Public Class GraphJobTests
         Next
     End Sub
 
+    ' A marker at 8 MHz on the parameter of column c (1 gain, 4 Zin), through the markers dialog.
+    Shared Sub AddMarker(c%)
+        MainForm.Modal(Sub() MouseA("C_PanelA_MouseDoubleClick", Point.Empty),
+                       Sub(d)
+                           Dim m As dlg_Marker2 = d
+                           T.Click(d, "btnAddMkr2")
+                           For Each k In {c, 6, 11} : m.setDataGridView(k, 0) : Next
+                           m.DataGridView1.Item(10, 0).Value = "8M"
+                           T.Click(d, "OK_Button")
+                       End Sub)
+    End Sub
     ' Job 25: a double-click on the gain graph opens the markers dialog; a gain marker at 8 MHz
     ' (Add marker, Gain, Freq., Display, Frequency "8M") gives the tooltip over it frequency and
     ' gain (1 uH in series, to a pixel); dragging it 10 pixels right moves it 10 samples on.
     <Fact>
     Sub Markers()
         Dim f = Series(enum_RLC.L, 1000)
-        MainForm.Modal(Sub() MouseA("C_PanelA_MouseDoubleClick", Point.Empty),
-                       Sub(d)
-                           Dim m As dlg_Marker2 = d
-                           T.Click(d, "btnAddMkr2")
-                           For Each c In {1, 6, 11} : m.setDataGridView(c, 0) : Next
-                           m.DataGridView1.Item(10, 0).Value = "8M"
-                           T.Click(d, "OK_Button")
-                       End Sub)
-        Plot()
+        AddMarker(1) : Plot()
         Dim mk = vMrk2(0)(0), p = Point.Round(oA(0).selRet.ptsGanancia(mk.iFr)) - New Size(2, 2)
         MouseA("C_PanelA_MouseMove", p)
         Dim tip = Split(f.ToolTip1.GetToolTip(panelA), vbCrLf), x = 2 * Math.PI * 8, g = 20 * Math.Log10(100 / Math.Sqrt((100 + x / 200) ^ 2 + x * x))
@@ -210,6 +223,17 @@ Public Class GraphJobTests
         Dim i = mk.iFr
         MouseA("C_PanelA_MouseDown", p) : MouseA("C_PanelA_MouseMove", p + New Size(10, 0)) : MouseA("C_PanelA_MouseUp", p)
         Assert.Equal(ptFr(i + 10), mk.FrFrom)
+    End Sub
+
+    ' A Zin marker on tab 0 does not blank the graphs of a new tab without markers.
+    <Fact>
+    Sub Tab_without_markers_after_Zin_marker()
+        Dim f = Series(enum_RLC.R, 100)
+        AddMarker(4) : Plot()
+        f.NewToolStripMenuItem.PerformClick() : Plot()
+        Assert.False(bAnalyseError(curCirc))
+        Assert.NotNull(oA(curCirc).selRet.ptsZsrc)
+        MainForm.Modal(Sub() MainForm.Handler("TabContext_MouseClick", f.CloseToolStripMenuItem), Sub(d) d.DialogResult = DialogResult.No)
     End Sub
 
     ' Job 28: in a new tab (open circuit), Overlap ▸ <tab 0> also analyses tab 0 (series 100 ohm,
