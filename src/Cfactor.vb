@@ -164,10 +164,10 @@ Public Class CFactor
     ''' </summary>
     Default Public Property Item(ByVal i As Integer) As Object
         Get
-            Return exp1(i)
+            Return exp(i)
         End Get
         Set(ByVal value As Object)
-            exp1(i) = value
+            exp(i) = value
         End Set
     End Property
     Public Shared Function opMult2(ByVal nID As Integer, ByVal A As CFactor, ByVal B As CFactor) As CFactor
