@@ -231,6 +231,8 @@ Public Class GraphJobTests
         Dim f = Series(enum_RLC.R, 100)
         AddMarker(4) : Plot()
         f.NewToolStripMenuItem.PerformClick() : Plot()
+        ' The X server maps the new tab's panels, so their paint may come a little later.
+        For i = 1 To 10 : Application.DoEvents() : Threading.Thread.Sleep(20) : Next
         Assert.False(bAnalyseError(curCirc))
         Assert.NotNull(oA(curCirc).selRet.ptsZsrc)
         MainForm.Modal(Sub() MainForm.Handler("TabContext_MouseClick", f.CloseToolStripMenuItem), Sub(d) d.DialogResult = DialogResult.No)
