@@ -241,8 +241,8 @@ Public Class CExpresio 'una variable determinada puede tener varias expresiones 
             End If
             If den.Count = 0 Then
                 factor = opMult2List(Me.nID, bVerb, Me.factor, B.den, vars, redondeix).facs
-                ' den takes B's numerator list itself, not a copy.
-                den = B.factor
+                ' den takes a copy of B's numerator list.
+                den = New ArrayList(B.factor)
             ElseIf B.den.Count = 0 Then
                 den = opMult2List(Me.nID, bVerb, Me.den, B.factor, vars, redondeix).facs
             Else
@@ -302,7 +302,7 @@ Public Class CExpresio 'una variable determinada puede tener varias expresiones 
             End If
             If Me.den.Count = 0 Then
                 Me.factor = opMult2List(Me.nID, bVerb, Me.factor, B.den, vars, redondeix).facs
-                Me.den = B.factor
+                Me.den = New ArrayList(B.factor)
             ElseIf B.den.Count = 0 Then
                 Me.den = opMult2List(Me.nID, bVerb, Me.den, B.factor, vars, redondeix).facs
             Else
@@ -449,10 +449,10 @@ Public Class CExpresio 'una variable determinada puede tener varias expresiones 
             Dim s As String = "("   'Tipo factor no puede cambiar el signo de cada producto
             For n = 0 To A.Length - 1
                 If A(n) Is Nothing Then Continue For
-                s += CExpresio.aStr2(A(n), A(n).vars, False)
-                If n < A.Length - 1 Then s += "," Else s += ")"
+                s += CExpresio.aStr2(A(n), A(n).vars, False) & ","
             Next
-            Return s
+            If s.EndsWith(",") Then s = s.Substring(0, s.Length - 1)
+            Return s & ")"
         End If
     End Function
 
@@ -489,6 +489,7 @@ densu:
                 fdat = A.den(0) : If fdat.coef Is Nothing Then GoTo pasax
             End If
             If Len(s) AndAlso s(0) = "+" Then s = Mid(s, 2)
+            If Len(s) = 0 AndAlso factDen_o_Todo <> 1 Then GoTo pasax
             ' A numerator of 1, -1 or 0 is printed without parentheses.
             If s <> "1" AndAlso s <> "-1" AndAlso s <> "0" Then s = "(" & s & ")"
             '---------------
@@ -499,9 +500,11 @@ densu:
             Next
             If Len(sD) AndAlso sD(0) = "+" Then sD = Mid(sD, 2)
             ' A denominator printing as 1 is omitted, and -1 only negates.
-            If sD = "1" Then
+            If factDen_o_Todo = 1 Then
+                s = sD
+            ElseIf sD = "1" Then
             ElseIf sD = "-1" Then
-                s = "-" & s
+                s = Replace("-" & s, "--", "+")
             Else
                 s += "/(" & sD & ")"
             End If
@@ -560,6 +563,7 @@ densu:
                 fdat = A.den(0) : If fdat.coef Is Nothing Then GoTo pasax
             End If
             If Len(s) AndAlso s(0) = "+" Then s = Mid(s, 2)
+            If Len(s) = 0 AndAlso factDen_o_Todo <> 1 Then GoTo pasax
             ' Unlike aStr2, the numerator and denominator are always parenthesised, even for a
             ' denominator of 1.
             s = "(" & s & ")" & "/("
@@ -570,7 +574,7 @@ densu:
                 If condecimal Then sD += "+" & Factor2.aStrTodo(vars, HTML, True) Else sD += "+" & Factor2.aStrTodo(vars, HTML)
             Next
             If Len(sD) AndAlso sD(0) = "+" Then sD = Mid(sD, 2)
-            s += sD & ")"
+            If factDen_o_Todo = 1 Then s = sD Else s += sD & ")"
         End If
 pasax:
         If Len(s) = 0 Then s = "0" Else If s(0) = "+" Then s = Mid(s, 2)
