@@ -107,16 +107,19 @@ cleanup:
                 If circle.tryParseCircle(result) Then
                     Return True
                 End If
+                Return False
             End If
             If result.tipo = conicType.ellipse Then
                 If ellipse.tryParseEllipse(result) Then
                     Return True
                 End If
+                Return False
             End If
             If result.tipo = conicType.parabola Then
                 If Parabola.tryParseParabola(result) Then
                     Return True
                 End If
+                Return False
             End If
         Catch ex As Exception
             Return False
@@ -154,7 +157,7 @@ End Class
 Public Class circle
 #Region "data"
     Private Radius As Double
-    Private center As Point
+    Private center As PointF
     Private cjoA, cjoB, cjoR As Complex
     Public sX, sY As String
 #End Region
@@ -162,21 +165,22 @@ Public Class circle
         Try
             cnc.circle1 = New circle
             With cnc.circle1
-                ' CInt rounds the centre to the nearest integer, and the radius is computed from
-                ' that rounded centre. For x^2+y^2-4x+6y-12=0, f=-2 and g=3, so the centre is
+                ' center and the radius take the exact centre. For x^2+y^2-4x+6y-12=0, f=-2 and g=3, so the centre is
                 ' (2,-3) and the radius is sqrt(4+9+12)=5.
-                .center = New Point(CInt(-cnc.f / cnc.a), CInt(-cnc.g / cnc.a))
+                Dim cx As Double = -cnc.f / cnc.a
+                Dim cy As Double = -cnc.g / cnc.a
+                .center = New PointF(CSng(cx), CSng(cy))
                 ' A negative argument gives NaN rather than an exception, so this case still
                 ' parses.
-                .Radius = Math.Sqrt(.center.X * .center.X + .center.Y * .center.Y - cnc.c)
-                .cjoA = New Complex(.center.X)
-                .cjoB = New Complex(.center.Y)
+                .Radius = Math.Sqrt(cx * cx + cy * cy - cnc.c / cnc.a)
+                .cjoA = New Complex(cx)
+                .cjoB = New Complex(cy)
                 .cjoR = New Complex(.Radius)
                 .sX = cnc.sX
                 .sY = cnc.sY
             End With
         Catch ex As Exception
-            ' CInt throws outside the Integer range, and that failure is recorded here.
+            ' A failure is recorded here.
             cnc.tipo = conicType.err
         End Try
         If cnc.tipo = conicType.err Then
@@ -228,7 +232,7 @@ Public Class circle
 End Class
 Public Class ellipse
 #Region "data"
-    Private a, b, h, k, eccentricity, distFocal As Double
+    Private a, b, h, k, eccentricity, distFocal, alpha As Double
     Private cjoA, cjoB, cjoH, cjoK, cjoEccentricity, cjoDistFocal As Complex
     Private center As Point
     Public sX, sY As String
@@ -238,16 +242,18 @@ Public Class ellipse
             With cnc
                 .ellipse1 = New ellipse
                 With .ellipse1
-                    ' The cross-term coefficient cnc.h is not used, so the axes are taken parallel
-                    ' to X and Y.
-                    .h = -cnc.f / cnc.a
-                    .k = -cnc.g / cnc.b
-                    ' For 4x^2+9y^2-16x+18y-11=0: h=2, k=-1, and 16+9+11=36, so a = sqrt(36/4) =
-                    ' 3.
-                    .a = Math.Sqrt((.h * .h * cnc.a + .k * .k * cnc.b - cnc.c) / cnc.a)
-                    ' In the same example, b = 3*sqrt(4/9) = 2, giving eccentricity sqrt(1-4/9) ≈
-                    ' 0.745.
-                    .b = .a * Math.Sqrt(cnc.a / cnc.b)
+                    ' The centre solves a*h + cnc.h*k = -f and cnc.h*h + b*k = -g. The axes are turned
+                    ' by alpha, which clears the cross term; with no cross term alpha is 0.
+                    Dim dt As Double = cnc.a * cnc.b - cnc.h * cnc.h
+                    .h = (cnc.h * cnc.g - cnc.b * cnc.f) / dt
+                    .k = (cnc.h * cnc.f - cnc.a * cnc.g) / dt
+                    .alpha = Math.Atan(2 * cnc.h / (cnc.a - cnc.b)) / 2
+                    Dim aX As Double = cnc.a * Math.Cos(.alpha) ^ 2 + cnc.h * Math.Sin(2 * .alpha) + cnc.b * Math.Sin(.alpha) ^ 2
+                    Dim c0 As Double = cnc.c + cnc.f * .h + cnc.g * .k
+                    ' For 4x^2+9y^2-16x+18y-11=0: h=2, k=-1, c0=-36, so a = sqrt(36/4) = 3 and
+                    ' b = sqrt(36/9) = 2, giving eccentricity sqrt(1-4/9) ≈ 0.745.
+                    .a = Math.Sqrt(-c0 / aX)
+                    .b = Math.Sqrt(-c0 / (cnc.a + cnc.b - aX))
                     .cjoA = New Complex(.a)
                     .cjoB = New Complex(.b)
                     .cjoH = New Complex(.h)
@@ -260,8 +266,7 @@ Public Class ellipse
                         .eccentricity = Math.Sqrt(1 - Math.Pow(.a / .b, 2))
                     End If
                     .cjoEccentricity = New Complex(.eccentricity)
-                    ' center holds h and k rounded, and is used only to choose the sign form. When
-                    ' h is within 0.5 of zero, the X part prints as plain X^2.
+                    ' center holds h and k rounded.
                     .center = New Point(CInt(.h), CInt(.k))
                     ' Abs makes the focal distance independent of which axis is longer; the
                     ' example gives sqrt(5) ≈ 2.236.
@@ -279,7 +284,7 @@ Public Class ellipse
     Public Overrides Function ToString() As String
         Dim s As String = ""
         Try
-            If center.X = 0 Then
+            If h = 0 Then
                 s = " " & sX & "^2 "
             ElseIf h > 0 Then
                 s = " (" & sX & " - " & cjoH.ToString & ")^2 "
@@ -287,9 +292,9 @@ Public Class ellipse
                 s = " (" & sX & " + " & (-cjoH).ToString & ")^2 "
             End If
             s &= " / " & (cjoA * cjoA).ToString
-            If center.Y = 0 Then
+            If k = 0 Then
                 s &= " + " & sY & "^2 "
-            ElseIf center.Y > 0 Then
+            ElseIf k > 0 Then
                 s &= " + (" & sY & " - " & cjoK.ToString & ")^2 "
             Else
                 s &= " + (" & sY & " + " & (-cjoK).ToString & ")^2 "
@@ -317,6 +322,7 @@ Public Class ellipse
                 s.Append("Minor axis = " & cjoA.ToString & vbNewLine)
             End If
             s.Append("Center at point: ( " & cjoH.ToString & ", " & cjoK.ToString & ")" & vbNewLine)
+            If alpha <> 0 Then s.Append("Rotation: " & (New Complex(alpha)).ToString & " radians" & vbNewLine)
             s.Append("Linear eccentricity = " & cjoDistFocal.ToString & vbNewLine)
             s.Append("Eccentricity = " & cjoEccentricity.ToString & vbNewLine)
         Catch ex As Exception
@@ -336,16 +342,17 @@ Public Class Parabola
             ' Together with the classification test h*h = a*b, this passes only when h = 0 and a*b
             ' = 0, meaning there is no cross term and one squared term is absent.
             If cnc.h * cnc.h <> 4 * cnc.a * cnc.b Then Return False
+            Dim sc As Double = cnc.a + cnc.b
             With pbla
                 .cnc = cnc
-                ' Asin needs sqrt(a) <= 1, so a > 1 yields NaN with no exception, and the NaN
-                ' carries into every value below.
-                .alpha = Math.Asin(Math.Sqrt(cnc.a)) - Math.PI / 2
-                .y0 = (cnc.f + cnc.g * Math.Tan(.alpha)) / (Math.Cos(.alpha) - Math.Sin(.alpha) * Math.Tan(.alpha))
-                .p = (.y0 * Math.Sin(.alpha) - cnc.g) / Math.Cos(.alpha)
-                .directriz = -.p / 2
+                ' The coefficients are divided by a + b, so the argument of Asin lies within 0
+                ' to 1.
+                .alpha = Math.Asin(Math.Sqrt(cnc.a / sc)) - Math.PI / 2
+                .y0 = (cnc.f / sc + cnc.g / sc * Math.Tan(.alpha)) / (Math.Cos(.alpha) - Math.Sin(.alpha) * Math.Tan(.alpha))
+                .p = (.y0 * Math.Sin(.alpha) - cnc.g / sc) / Math.Cos(.alpha)
                 ' When p is zero, this gives Infinity or NaN rather than throwing.
-                .x0 = (.y0 * .y0 - cnc.c) * 0.5 / .p
+                .x0 = (.y0 * .y0 - cnc.c / sc) * 0.5 / .p
+                .directriz = -.x0 - .p / 2
                 .cjoAlpha = New Complex(.alpha)
                 .cjoDirectriz = New Complex(.directriz)
                 .cjoP = New Complex(Math.Abs(.p))
