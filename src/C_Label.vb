@@ -23,12 +23,12 @@ Public Class C_Eval4
 
     Sub New(sender As CSender, eq As String, bRedondeix As Boolean)
         ret.sender = sender
-        bRedondeix = bRedondeix
+        ret.bRedondeix = bRedondeix
         cnfcpy = New conforma(sender.nID, "(" + eq + ")")
         cnf = New conforma
         ReDim cnf.vEqFactorType(cnfcpy.vEqFactorType.Length - 1)
         ReDim cnf.vEqFactor(cnfcpy.vEqFactor.Length - 1)
-        Me.eq = Microsoft.VisualBasic.Join(cnf.vEqFactor, " ")
+        Me.eq = Microsoft.VisualBasic.Join(cnfcpy.vEqFactor, " ")
     End Sub
 
     ReadOnly Property retEq As String
@@ -172,6 +172,7 @@ lb:
         Dim cj2 As complejos
         Try
             cj1 = factor(iCg)
+            Dim bChgSgnBase As Boolean = bMustChgSgn
             While iCg < fin AndAlso cnf.vEqFactor(iCg) = ""
                 iCg += 1
             End While
@@ -183,6 +184,10 @@ lb:
                     Case "^"
                         iCg += 1
                         cj2 = factor(iCg)
+                        If bMustChgSgn Then
+                            cj2 = complejos.opResta(New complejos("0"), cj2)
+                            bMustChgSgn = False
+                        End If
                         cj1 = complejos.opPower(ret.sender.nID, cj1, cj2)
 
                     Case Else
@@ -191,8 +196,8 @@ lb:
             End While
 lb:
             ' The pending unary minus is applied after the ^ loop, to the value this level built.
-            If bMustChgSgn Then
-                cj1.opChgSgn()
+            If bChgSgnBase Then
+                cj1 = complejos.opResta(New complejos("0"), cj1)
                 bMustChgSgn = False
 
             End If
@@ -630,13 +635,17 @@ Public Class C_Label
         If (bSelected) Then
             mapGraphics.DrawRectangle(Pens.Red, New sd.Rectangle(0, 0, map.Width - 1, map.Height - 1))
         Else
-            mapGraphics.FillRectangle(New sd.SolidBrush(Me.BackColor), New sd.Rectangle(0, 0, map.Width - 1, map.Height - 1))
+            Using bgBrush As New sd.SolidBrush(Me.BackColor)
+                mapGraphics.FillRectangle(bgBrush, New sd.Rectangle(0, 0, map.Width - 1, map.Height - 1))
+            End Using
         End If
         Dim mySolidBrush As New System.Drawing.SolidBrush(Me.ForeColor)
         mapGraphics.DrawString(Str, fnt, mySolidBrush, Me.Width / 2, 0, stringFormat)
         gr.DrawImage(map, Me.Location)
         mapGraphics.Dispose()
         map.Dispose()
+        mySolidBrush.Dispose()
+        stringFormat.Dispose()
         Exit Sub  '*******************************************************
     End Sub
 
@@ -697,9 +706,9 @@ Public Class C_Label
             Return True
         ElseIf rctEti.Contains(New Point(CInt(rct.Location.X + rct.Width), rct.Location.Y)) Then
             Return True
-        ElseIf rctEti.Contains(New Point(CInt(rct.Location.X), rct.Location.Y + Me.Height)) Then
+        ElseIf rctEti.Contains(New Point(CInt(rct.Location.X), rct.Location.Y + rct.Height)) Then
             Return True
-        ElseIf rctEti.Contains(New Point(CInt(rct.Location.X + rct.Width), rct.Location.Y + Me.Height)) Then
+        ElseIf rctEti.Contains(New Point(CInt(rct.Location.X + rct.Width), rct.Location.Y + rct.Height)) Then
             Return True
 
         ElseIf rct.Contains(rctEti.Location) Then
