@@ -83,6 +83,7 @@ Public Class C_Panel
                 Dim rct As Rectangle : rct = C_Pt.normalizedRct(ptRubberBand(0), ptRubberBand(1))
                 Dim ppt As New Pen(Color.FromArgb(128, 128, 128, 128), 3)
                 e.Graphics.DrawRectangle(ppt, rct)
+                ppt.Dispose()
                 e.Graphics.Restore(state)
             End If
 
@@ -134,6 +135,7 @@ Public Class C_Panel
                     Dim sz As SizeF = e.Graphics.MeasureString(j.ToString, font, 35)
                     ' Numbers end 3 px right of the node and sit just above it.
                     e.Graphics.DrawString(j.ToString, font, Brushes.RoyalBlue, vPt(curC)(j).pt.X + 3 - sz.Width, vPt(curC)(j).pt.Y - sz.Height + 2)
+                    font.Dispose()
                 Next j
             End If
 
@@ -229,6 +231,7 @@ L0:
                 Invalidate()
             End If
         Catch ex As Exception
+            dlg_Log.logfile(ex, "")
         End Try
     End Sub
     ''' <summary>
@@ -539,7 +542,7 @@ L0:
                 ReDim vSelMouseUp(lst.Length - 1)
                 Array.Copy(lst, vSelMouseUp, lst.Length)
                 Static sum As New Point(0, 0)
-                If Math.Abs(incrMouse.X) < 4 AndAlso Math.Abs(incrMouse.Y) < 4 Then Exit Sub
+                If Math.Abs(incrMouse.X) < 4 AndAlso Math.Abs(incrMouse.Y) < 4 Then GoTo L0
                 sum += CType(incrMouse, Size)
                 Dim soloSrc As Boolean, soloLoad As Boolean
                 Dim hasSrc As C_RLC = Nothing
@@ -679,6 +682,8 @@ L0:
 
             Dim paintArgs As New PaintEventArgs(objgr, rct1)
             pinta(Nothing, paintArgs, False, True)
+            objgr.Dispose()
+            objbmp.Dispose()
 
         Catch ex As Exception
             dlg_Log.logfile(ex, "")
@@ -693,7 +698,6 @@ L0:
                     vSelMouseUp(i).moveTo(C_Pt.ptNearest2Grid(vSelMouseUp(i).location + CType(vSelMouseUp(i).ptLinea(0), Size)), False, True)
                     If vSelMouseUp(i).tipo = enum_RLC.oblicuo Then
                         vSelMouseUp(i).ptLinea(1) = C_Pt.ptNearest2Grid(vSelMouseUp(i).ptLinea(1))
-                        Exit For
                     End If
                 Next
             End If
