@@ -50,16 +50,16 @@ Public Class C_PanelA
                 .Location = New Point(0, 0)
             End With
             Windipoles.pnlMrk(curCirc) = pnlMrk
+            AddHandler pnlMrk.MouseDown, AddressOf pnlMrk_MouseDown
+            AddHandler pnlMrk.MouseMove, AddressOf pnlMrk_MouseMove
+            AddHandler pnlMrk.MouseUp, AddressOf pnlMrk_MouseUp
+            AddHandler pnlMrk.DoubleClick, AddressOf _
+                pnlMrk_MouseDoubleClick
         Else
             pnlMrk = Windipoles.pnlMrk(curCirc)
             pnlMrk.BorderStyle = BorderStyle.FixedSingle
         End If
         pnlMrk.BackColor = Color.Transparent ' necesario para mostrar botones
-        AddHandler pnlMrk.MouseDown, AddressOf pnlMrk_MouseDown
-        AddHandler pnlMrk.MouseMove, AddressOf pnlMrk_MouseMove
-        AddHandler pnlMrk.MouseUp, AddressOf pnlMrk_MouseUp
-        AddHandler pnlMrk.DoubleClick, AddressOf _
-            pnlMrk_MouseDoubleClick
     End Sub
     ''' <summary>
     ''' Gives the saved box position as "X|Y", the form ParsePnlMrk reads back; pos2Mrk is indexed
@@ -112,6 +112,7 @@ Public Class C_PanelA
     Sub pinta(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         If bb Then Exit Sub
         bb = True
+        Dim circAux As Integer = curCirc
         Try
             Static bb As Integer
             bb = 1 - bb : If bb = 0 Then Exit Sub
@@ -130,7 +131,7 @@ Public Class C_PanelA
             ' A circuit whose paint threw once stays skipped until bAnalyseError is cleared.
             If bAnalyseError(curCirc) Then Exit Sub
             If (BackgroundImage Is Nothing) Then setBackground()
-            Dim circAux As Integer = curCirc
+            circAux = curCirc
             Dim bRetLossPlot As Boolean = False
             Dim minRetLoss As Double = 0
             For circ As Integer = 0 To oA.Length - 1
@@ -162,7 +163,7 @@ Public Class C_PanelA
                 ' to each drawn circuit and restored at the end.
                 curCirc = circ
                 Dim an = grf.getPoints(oA(o))
-                If an Is Nothing Then Exit Sub
+                If an Is Nothing Then curCirc = circAux : Exit Sub
                 oA(o) = an
                 If bDspPhase Then
                     ' A trace is drawn only with more than 10 points.
@@ -177,7 +178,8 @@ Public Class C_PanelA
                     e.Graphics.DrawLines(penRetLos, an.selRet.ptsRetLoss)
                     bRetLossPlot = True
                 End If
-                If Not bdspMrk Then Exit For
+                If circ <> circAux AndAlso circ < overlappingclrs.Length Then penGan.Dispose() : penRetLos.Dispose() : penPhase.Dispose()
+                If Not bdspMrk Then Continue For
                 If circ = circAux AndAlso vMrk2.Length > circ AndAlso Not vMrk2(circ) Is Nothing Then
                     ' The outer array is shared with vFr2, so emptying these five rows also
                     ' empties vFr2's rows; vFr2 must have at least five.
@@ -241,9 +243,9 @@ Public Class C_PanelA
                                     With vMrk2(curCirc)(k)
                                         ' Fr = 0 means no sample yet, so the first one is taken;
                                         ' after that the marker moves to a sample that is nearer
-                                        ' to FrFrom than to the current Fr. With ptFr = {10, 12,
+                                        ' to FrFrom than the current Fr is. With ptFr = {10, 12,
                                         ' 14} and FrFrom = 13.5 it ends on 14, iFr = 2.
-                                        Dim x As Double = .Fr - ptFr(i)
+                                        Dim x As Double = .FrFrom - .Fr
                                         Dim x2 As Double = .FrFrom - ptFr(i)
                                         If Math.Abs(x) > Math.Abs(x2) OrElse .Fr = 0 Then .Fr = ptFr(i) : .iFr = i
                                     End With
@@ -350,6 +352,7 @@ Public Class C_PanelA
                     Next
                 End If
             Next
+            curCirc = circAux
             If Not oA Is Nothing AndAlso curCirc < oA.Length AndAlso Not oA(curCirc) Is Nothing Then
                 Dim txt As String
                 ' The en-US culture keeps a period as the decimal mark whatever the user's locale.
@@ -400,6 +403,7 @@ Public Class C_PanelA
             End If
         Catch ex As Exception
             dlg_Log.logfile(ex, "")
+            curCirc = circAux
             ' Marks the circuit as failed so later paints skip it, and drops the background so it
             ' is rebuilt.
             bAnalyseError(curCirc) = True
@@ -613,6 +617,7 @@ Public Class C_PanelA
                                   5 + rc.Top + i * 15)
             e.Graphics.DrawString(t2(2), fntMrk, b, rc.Left + 5 + 120, _
                                   5 + rc.Top + i * 15)
+            b.Dispose()
             j = True
         Next
         ' The frame is drawn only when at least one marker line was drawn.
