@@ -269,7 +269,7 @@ seguir:
         ByRef vRLC() As C_RLC, ByVal vPt() As C_Pt)
 
         For iVertex = 0 To oldPt.Length - 1
-            gr.DrawImage(C_Rejilla.getGridBmp(New Rectangle(oldPt(iVertex).pt.X - 1, oldPt(iVertex).pt.Y - 1, 3, 3)), oldPt(iVertex).pt)
+            gr.DrawImage(C_Rejilla.getGridBmp(New Rectangle(oldPt(iVertex).pt.X - 1, oldPt(iVertex).pt.Y - 1, 3, 3)), New Point(oldPt(iVertex).pt.X - 1, oldPt(iVertex).pt.Y - 1))
         Next
 
     End Sub
@@ -344,6 +344,7 @@ seguir:
             End If
         End If
         For iRLC As Integer = 0 To vPt(i).vRLC.Length - 1
+            If vPt(i).vRLC(iRLC).tipo <> enum_RLC.oblicuo Then Continue For
             Dim nodo As Integer = vPt(i).iRLC(iRLC)
             ' 1 - nodo picks the other end of a two-terminal element, 0 to 1 and 1 to 0.
             Dim ptEnd As Point = Point.Add(vPt(i).vRLC(iRLC).ptLinea(1 - nodo), vPt(i).vRLC(iRLC).location)
