@@ -38,10 +38,10 @@ Public Class C_Rejilla
             ' paso ≈ 18.9 px.
             Dim paso As Double = Double.Parse(CStr(d), us) * ppmm
             Dim step2 As Double = Double.Parse(CStr(d), us) * ppmm
-            ' maxH reads the class constant docHeight (297 mm) because the parameter is spelled
-            ' docHeigth, while maxW reads the docWidth parameter, which hides the constant.
-            Dim maxH As Double = Double.Parse(CStr(docHeight), us) * ppmm
-            Dim maxW As Double = Double.Parse(CStr(docWidth), us) * ppmm
+            ' maxH reads the docHeigth parameter and maxW reads the docWidth parameter, which
+            ' hides the constant.
+            Dim maxH As Double = docHeigth * ppmm
+            Dim maxW As Double = docWidth * ppmm
             Dim anchuraLin As Integer = 192
             Dim x As Integer
             Dim y As Double
@@ -70,7 +70,7 @@ Public Class C_Rejilla
 
     Public Shared Sub rejilla10pixels()
         Try
-            Dim bmp As New Bitmap(10, 10, Imaging.PixelFormat.Format16bppGrayScale)
+            Dim bmp As New Bitmap(10, 10, Imaging.PixelFormat.Format24bppRgb)
             Dim gr As Graphics = Graphics.FromImage(bmp)
             Dim pt As Point
             pt = New Point(9, 9)
@@ -90,6 +90,7 @@ Public Class C_Rejilla
             gr.Clear(Color.FromArgb(200, 200, 200))
             ' The background ends up white because this Clear repaints the whole bitmap.
             gr.Clear(Color.White)
+            gr.Dispose()
             Dim step1 As Double = ppmm
             Dim step2 As Double = ppmm
             Dim x, init As Integer
@@ -101,6 +102,8 @@ Public Class C_Rejilla
 
             If rct.X Mod ppmm <> 0 Then init += ppmm
             If rct.Y Mod ppmm <> 0 Then y += ppmm
+            init -= rct.X
+            y -= rct.Y
             Dim arPt As Point() = {}
             For x = init To rct.Width - 1 Step step1
                 For y2 As Integer = y To rct.Height - 1 Step step2
@@ -216,7 +219,7 @@ Public Class C_Resonance_Panel
                 If rlc IsNot Nothing Then
                     Dim s As String = String.Format("{0}/{1}", rlc.iNode(0), rlc.iNode(1))
                     rlc = C_RLC.getRLCByID(id_RLC(1))
-                    s += "  " & String.Format("{0}/{1}", rlc.iNode(0), rlc.iNode(1))
+                    If rlc IsNot Nothing Then s += "  " & String.Format("{0}/{1}", rlc.iNode(0), rlc.iNode(1))
                     fre &= vbCrLf & s
                 End If
             End If
@@ -265,6 +268,7 @@ Public Class C_Resonance_Panel
                     End If
                     i += 1
                 Loop Until i > 1
+                If Lh = 0 OrElse Ch = 0 Then Return 0
                 ' f = 1 / (2π√(LC)) with L in nH and C in pF, e.g. 100 nH and 100 pF give LC =
                 ' 1e-17 and f ≈ 50.3 MHz.
                 value = 1 / (2 * PI * Sqrt(Lh * 0.000000001 * Ch * 0.000000000001))
@@ -461,9 +465,9 @@ Public Class C_Resonance_Panel
             Return True
         ElseIf rct2.Contains(New Point(rct.Location.X + rct.Width, rct.Location.Y)) Then
             Return True
-        ElseIf rct2.Contains(New Point(rct.Location.X, rct.Location.Y + Me.Height)) Then
+        ElseIf rct2.Contains(New Point(rct.Location.X, rct.Location.Y + rct.Height)) Then
             Return True
-        ElseIf rct2.Contains(New Point(rct.Location.X + rct.Width, rct.Location.Y + Me.Height)) Then
+        ElseIf rct2.Contains(New Point(rct.Location.X + rct.Width, rct.Location.Y + rct.Height)) Then
             Return True
         ElseIf rct.Contains(rct2.Location) Then
             Return True
