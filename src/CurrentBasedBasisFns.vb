@@ -64,7 +64,7 @@ Public Class Gauss_Elimination
 
                 pivot_fila = i                      'Indicamos que nuestro PIVOTE será la fila de la diagonal principal casi siempre
                 pivot_col = i
-                pivot = Matr(pivot_fila)(Token_col(pivot_col)).opNorm
+                pivot = Matr(Token(pivot_fila))(Token_col(pivot_col)).opNorm
 
                 'Buscamos pivote máximo de la fila de la columna i
                 '------------------------------------------------------
@@ -78,6 +78,7 @@ Public Class Gauss_Elimination
                         If pivot < Matr(Token(j))(Token_col(k)).opNorm Then                 'Si el elemento a buscar es mayor que la cota superior--> nuevo piv
                             pivot_fila = j                  'Guardamos orden fila del elemento mayor
                             pivot_col = k                   'Guardamos orden columna del elemento mayor
+                            pivot = Matr(Token(j))(Token_col(k)).opNorm
                         End If
                     Next
                 Next
@@ -255,7 +256,7 @@ Public Class Gauss_Elimination
 
                 pivot_fila = i                      'Indicamos que nuestro PIVOTE será la fila de la diagonal principal casi siempre
                 pivot_col = i
-                pivot = Matr.vVect(pivot_fila).vPoly(Token_col(pivot_col)).cf(0).opNorm
+                pivot = Matr.vVect(Token(pivot_fila)).vPoly(Token_col(pivot_col)).cf(0).opNorm
 
                 'Buscamos pivote máximo de la fila de la columna i
                 '------------------------------------------------------
@@ -266,6 +267,7 @@ Public Class Gauss_Elimination
                         If pivot < Matr.vVect(Token(j)).vPoly(Token_col(k)).cf(0).opNorm Then                 'Si el elemento a buscar es mayor que la cota superior--> nuevo piv
                             pivot_fila = j                  'Guardamos orden fila del elemento mayor
                             pivot_col = k                   'Guardamos orden columna del elemento mayor
+                            pivot = Matr.vVect(Token(j)).vPoly(Token_col(k)).cf(0).opNorm
                         End If
                     Next
                 Next
