@@ -60,6 +60,7 @@ Public Class dlg_design_FixedValues
         ' The selection index is saved before the insertion and put back before the circuit is
         ' parsed again.
         Dim BLButtonIndex As Int32 = Windipoles.BLSelIndex
+        Dim sBefore As String = Windipoles.aStrCircuito()
         ' S < 2 covers low pass, high pass and band stop. Only band pass takes the other branch,
         ' which calls the same builder.
         If S < 2 Then
@@ -83,6 +84,7 @@ Public Class dlg_design_FixedValues
                 bSucc = True
             End If
         End If
+        If Not bSucc Then Windipoles.parseCircuitoDsp(sBefore)
         ' Runs whether or not anything was added.
         Windipoles.wd.DSP()
         Return bSucc
@@ -223,6 +225,7 @@ Public Class dlg_design_FixedValues
             ' CheckedChanged fires while the designer sets the defaults. It is ignored until Shown
             ' has saved the box copies.
             If Not bInit Then Exit Sub
+            lastI = S
             ' This order must match the S values: LP = 1, HP = -1, PB = 2, SB = -3.
             Dim chk() As Boolean = {rbLP.Checked, rbHP.Checked, rbPB.Checked, rbSB.Checked}
             Dim i As Int32 = Array.IndexOf(chk, True)
@@ -254,9 +257,13 @@ Public Class dlg_design_FixedValues
                 lblF2.Text = "        F2"
                 lbldB1.Text = "dB"
                 lbldB2.Text = "dB"
-                ' Restores the saved second frequency for low and high pass. Writing tbF2 re-runs
-                ' calcEpsilon and getData.
+                ' Restores the saved second frequency and, after band modes, the attenuations for
+                ' low and high pass. Writing tbF2 re-runs calcEpsilon and getData.
                 tbF2.Text = cpytb(1)
+                If lastI <> -100 AndAlso lastI <> 1 AndAlso lastI <> -1 Then
+                    tbdB1.Text = cpytb(2)
+                    tbdB2.Text = cpytb(3)
+                End If
                 tbdB1.ReadOnly = False
                 tbdB2.ReadOnly = False
                 tbdB1.Visible = True
@@ -462,7 +469,7 @@ Public Class dlg_design_FixedValues
                 '
                 nTry = 2
                 ' Tries N = 2..9 and keeps the first N whose attenuation
-                ' 10*log10(1+eps^2*T_N(F2/F1)^2) reaches A(2). With eps = 1, 10 MHz, 15 MHz and 15
+                ' 10*log10(1+eps^2*T_N(F2/F1)^2), with F1/F2 for high pass, reaches A(2). With eps = 1, 10 MHz, 15 MHz and 15
                 ' dB, N = 2 gives 11.2 dB and N = 3 gives 19.1 dB, so N = 3.
                 Do
                     Dim ts As String = (epsilon * epsilon).ToString(us) + "*(" + sCn(nTry) + ")^2"    ' In this case
@@ -473,7 +480,7 @@ Public Class dlg_design_FixedValues
                     '
                     ' replace ts by value
                     '
-                    exp = Replace(exp, "w", "(" + (F(2) / F(1)).ToString(us) + ")")
+                    exp = Replace(exp, "w", "(" + If(S = -1, F(1) / F(2), F(2) / F(1)).ToString(us) + ")")
                     Dim fr As New formulas2(0, exp, False)
                     Dim a_n As Double = fr.retCoef.coef(0).C(0)
                     If a_n >= Atten Then
@@ -623,6 +630,12 @@ Public Class dlg_design_FixedValues
                 End If
             End If
 
+            ' Every filter type is limited to 2..9 sections, since sCn only holds T0 to T9.
+            If N > 9 OrElse N < 2 Then
+                Return False
+            Else
+                tbN.Text = N.ToString
+            End If
             Dim i As Int32 = 0
             Dim p1 As Point = Windipoles.desplazarRLC_src(0, 0)
             Dim d1 As New Point(0, 0)
@@ -635,7 +648,7 @@ Public Class dlg_design_FixedValues
             ' Check for aun free LC
             '
             i = Windipoles.vFr(Windipoles.curCirc).Length
-            ReDim Preserve Windipoles.vFr(Windipoles.curCirc)(i)
+            ReDim Preserve Windipoles.vFr(Windipoles.curCirc)(i - 1)
 
             '
             ' Reference to circuit is maintained in the vRLC array
@@ -643,13 +656,6 @@ Public Class dlg_design_FixedValues
             Dim nLast As Int32
 
             Dim pts0() As Point = {New Point(p1.X, p1.Y), New Point(0, 0)}
-
-            ' Every filter type is limited to 2..9 sections, since sCn only holds T0 to T9.
-            If N > 9 OrElse N < 2 Then
-                Return False
-            Else
-                tbN.Text = N.ToString
-            End If
 
             ' ========================================================================================================
             ' >>>>>>>>>>>  Consider the highest frequency as cut-off
@@ -1148,9 +1154,9 @@ Public Class dlg_design_FixedValues
         Catch ex As Exception
             dlg_Log.logfile(ex, "")
             Dim msg As String = ex.ToString
+            Return False
         End Try
-        ' An exception raised after the input checks is logged, and the function still returns
-        ' True.
+        ' An exception raised after the input checks is logged, and the function returns False.
         Return True
     End Function
 
