@@ -199,13 +199,13 @@ Public Class Gauss_EliminationOld
             Next Fc
             For pivN = 0 To Ma.Length - 2
                 Dim FcMx As Integer = pivN, ClMx As Integer = pivN, pivD As Double
-                pivD = Ax(FcMx)(Jw(ClMx)).opNorm
+                pivD = Ax(Iw(FcMx))(Jw(ClMx)).opNorm
                 For Fc = pivN + 1 To Bx.Length - 1
                     ' Only column pivN is searched, so ClMx stays pivN and Jw keeps its identity
                     ' order. Var therefore follows nomVar.
                     For Cc = pivN To pivN
                         If pivD < Ax(Iw(Fc))(Jw(Cc)).opNorm Then
-                            FcMx = Fc : ClMx = Cc
+                            FcMx = Fc : ClMx = Cc : pivD = Ax(Iw(Fc))(Jw(Cc)).opNorm
                         End If
                     Next Cc
                 Next Fc
