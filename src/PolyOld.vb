@@ -157,6 +157,7 @@ Public Class PolyOld
             For i = 0 To cf.Length - 1
                 cf(i) = -cf(i)
             Next
+            If PolyResto IsNot Nothing Then PolyResto.opChgSgn()
         Catch ex As Exception
         End Try
     End Sub
@@ -166,7 +167,7 @@ Public Class PolyOld
     Public Shared Function opConjugate(Pa As PolyOld) As PolyOld
         Dim Pb As New PolyOld(Pa)
         For i As Integer = 0 To Pb.cf.Length - 1
-            Pb.cf(i).Im *= -1
+            Pb.cf(i) = New ComplexOld(Pb.cf(i).Re, -Pb.cf(i).Im)
         Next
         Return Pb
     End Function
@@ -194,6 +195,7 @@ Public Class PolyOld
                     Loop
                 End If
             Next
+            If p.PolyResto IsNot Nothing Then p.PolyResto = -p.PolyResto
         Catch ex As Exception
             Throw ex
         End Try
@@ -379,7 +381,7 @@ Public Class PolyOld
                     p.PolyDivisor = New PolyOld(polyA.PolyDivisor)
                 End If
             Else
-                Dim nu1 As PolyOld = polyA.PolyResto * polyB.PolyDivisor + polyB.PolyResto * polyA.PolyDivisor
+                Dim nu1 As PolyOld = polyA.PolyResto * polyB.PolyDivisor + If(bSumar, polyB.PolyResto, -polyB.PolyResto) * polyA.PolyDivisor
                 Dim dvsr As PolyOld = polyA.PolyDivisor * polyB.PolyDivisor
                 p.PolyResto = nu1
                 p.PolyDivisor = dvsr
@@ -397,6 +399,7 @@ Public Class PolyOld
             For i As Integer = 0 To p.cf.Length - 1
                 p.cf(i) *= db
             Next
+            If p.PolyResto IsNot Nothing Then p.PolyResto = db * p.PolyResto
         Catch ex As Exception
             Throw ex
         End Try
@@ -408,6 +411,7 @@ Public Class PolyOld
             For i As Integer = 0 To p.cf.Length - 1
                 p.cf(i) *= db
             Next
+            If p.PolyResto IsNot Nothing Then p.PolyResto = p.PolyResto * db
         Catch ex As Exception
             Throw ex
         End Try
@@ -518,7 +522,7 @@ Public Class PolyOld
                 Dim Pb_dvs As New PolyOld(polyB.PolyDivisor)
                 Dim f1, f2, f3 As PolyOld
                 f1 = Pa * Pb_nu / Pb_dvs
-                f2 = Pb * Pa_nu / Pb_nu
+                f2 = Pb * Pa_nu / Pa_dvs
                 f3 = Pa_nu * Pb_nu / (Pa_dvs * Pb_dvs)
 
                 q += (f1 + f2 + f3)
@@ -549,6 +553,7 @@ Public Class PolyOld
             For i As Integer = 0 To p.cf.Length - 1
                 p.cf(i) /= cf
             Next
+            If p.PolyResto IsNot Nothing Then p.PolyResto = p.PolyResto / cf
         Catch ex As Exception
             Throw ex
         End Try
@@ -760,6 +765,8 @@ Public Class PolyOld
         ElseIf polyA.PolyResto IsNot Nothing Then
 
             Dim Pa As New PolyOld(polyA)
+            Pa.PolyResto = Nothing
+            Pa.PolyDivisor = Nothing
             Dim Pa_nu As New PolyOld(polyA.PolyResto)
             Dim Pa_dvs As New PolyOld(polyA.PolyDivisor)
             Dim Pb As New PolyOld(polyB) 'una copia del denominador sin PolyResto
@@ -774,10 +781,12 @@ Public Class PolyOld
 
             Dim Pa As New PolyOld(polyA)
             Dim Pb As New PolyOld(polyB)
+            Pb.PolyResto = Nothing
+            Pb.PolyDivisor = Nothing
             Dim Pb_nu As New PolyOld(polyB.PolyResto)
             Dim Pb_dvs As New PolyOld(polyB.PolyDivisor)
 
-            Q = Pa * (Pb * Pb_dvs + Pb_nu) / (Pb_dvs * 1)
+            Q = Pa * Pb_dvs / (Pb * Pb_dvs + Pb_nu)
             Q.opReduceComonExponents()
             Return Q
 
@@ -959,6 +968,7 @@ Public Class PolyOld
 
             Dim cf_N As ComplexOld = Nothing
             p.opDegree(cf_N, p.varIds, Nothing)
+            If cf_N Is Nothing Then cf_N = If(p.cf(0).esCero, New ComplexOld(1), New ComplexOld(p.cf(0)))
             If cf_N.Re <> 1 OrElse cf_N.Im <> 0 Then
                 For j = 0 To p.cf.Length - 1
                     p.cf(j) /= cf_N
@@ -1064,6 +1074,8 @@ Public Class PolyOld
                             Array.Copy(varIds, i + 1, varIds, i, varIds.Length - i - 1)
                         End If
                         ReDim Preserve varIds(0 To varIds.Length - 2)
+                    Else
+                        varIds = New Integer() {}
                     End If
                 End If
             Next
@@ -1089,7 +1101,10 @@ Public Class PolyOld
 
                 If PolyDivisor.isComplexOld AndAlso
                     PolyDivisor.cf(0).Im = 0 AndAlso PolyDivisor.cf(0).Re = 1 Then
-                    Dim p As New PolyOld(PolyResto)
+                    Dim p As New PolyOld(Me)
+                    p.PolyResto = Nothing
+                    p.PolyDivisor = Nothing
+                    p += PolyResto
                     copyToThis(p)
                     PolyResto = Nothing 'La suma, llama opReduceComon..., no es infinita
                     PolyDivisor = Nothing
@@ -1097,8 +1112,8 @@ Public Class PolyOld
                     Dim p_rato As PolyOld = PolyResto / PolyDivisor
                     If p_rato.isComplexOld OrElse Not p_rato.cf(0).esCero Then
                         Dim pQ As New PolyOld(Me)
-                        pQ.PolyResto = p_rato.PolyResto
-                        pQ.PolyDivisor = p_rato.PolyDivisor
+                        pQ.PolyResto = Nothing
+                        pQ.PolyDivisor = Nothing
                         pQ += p_rato
                         copyToThis(pQ)          ' La división puede hacer que aparezcan los dos miembros
                     End If
@@ -1182,7 +1197,7 @@ Public Class PolyOld
         Dim m As ComplexOld
         Try
             m = New ComplexOld(cf(0))
-            Dim eva As Integer = exp(0)(varIds.Length - 1)
+            Dim eva As Integer = If(varIds.Length = 0, 0, exp(0)(varIds.Length - 1))
             Dim eva_1 As Integer = eva
             Dim j As Integer
             For j = 1 To cf.Length - 1
@@ -1248,7 +1263,7 @@ Public Class PolyOld
                 End If
             Else
                 Dim vars() As Integer = varUnion(Me, PolyResto)
-                If vars.Length = 0 Then Return Me.PolyDivisor.varIds.Length > 1
+                If Me.varIds.Length + PolyResto.varIds.Length = 0 Then Return Me.PolyDivisor.varIds.Length > 1
                 If vars.Length > 1 Then Return True
                 If Me.PolyDivisor.varIds.Length > 1 OrElse (Me.PolyDivisor.varIds.Length = 1 AndAlso Array.IndexOf(vars, Me.PolyDivisor.varIds(0)) = -1) Then Return True
             End If
