@@ -82,9 +82,9 @@ Public Class polynomialSort
             Next
             degreeMaxVar = minDegree
             Me.minDegree = minDegree
-            ' degree is still 0 here, so any positive exponent qualifies and the last one wins.
+            ' Each exponent is compared with the largest so far, so the highest one wins.
             For i As Int32 = 0 To p1.expCf.Length - 1
-                If p1.expCf(i) > Me.degree Then degreeMaxVar = p1.expCf(i)
+                If p1.expCf(i) > degreeMaxVar Then degreeMaxVar = p1.expCf(i)
             Next
             ' The order is now descending, so exp(0) and cf(0) hold the leading term.
             Array.Reverse(ps)
