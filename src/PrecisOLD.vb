@@ -134,12 +134,12 @@ Namespace WinDipoles
 
                 End If
                 If exp > 200 Then
-                    Return CDbl(dec) * 1.0E+200 ' da inf esto?
+                    Return CDbl(dec) * 1.0E+200 * (10.0 ^ (exp - 200)) / den ' da inf esto?
 
 
                 End If
                 If exp < -200 Then
-                    Return CDbl(dec) * 1.0E-200 ' me pregunto si no me conviene siempre
+                    Return CDbl(dec) * 1.0E-200 * (10.0 ^ (exp + 200)) / den ' me pregunto si no me conviene siempre
 
 
                 End If
@@ -486,9 +486,9 @@ L1:
             End If
 L0:         ' Salida del mapaGrafico
             If redondeo Then
-                s = Math.Round(db, 3).ToString(us)
+                s = Math.Round(dbaux, 3).ToString(us)
             Else
-                s = db.ToString(us)
+                s = dbaux.ToString(us)
             End If
 
 
@@ -597,6 +597,7 @@ L0:         ' Salida del mapaGrafico
 
 
             End If
+            Return opCompara(opB)
         End Function
         Sub opSuma(opB As PrecisOld)
             Try
@@ -746,6 +747,7 @@ L0:         ' Salida del mapaGrafico
                     den *= db2
                 Else
                     dec /= opB.dec
+                    dec *= CDec(opB.den)
                     exp -= opB.exp
                     actualiza()
 
