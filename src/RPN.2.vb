@@ -143,7 +143,7 @@ Partial Public Class RPN
                             ' Otherwise the top leaves while its precedence is at least that of
                             ' o2, so 8-3-2 gives 8 3 - 2 -.
                             If o2 > 1 AndAlso vStack(iVarsInStack - 1) < outType.leftParenth AndAlso isOperator(output) Then
-                                If (op_left_assoc(o2) AndAlso op_preced(o2) <= op_preced(output)) OrElse (Not op_left_assoc(o2) AndAlso op_preced(o2) <= op_preced(output)) OrElse (isOperator(o2) AndAlso (isFunction(output) OrElse isCustomFunc(output))) Then
+                                If (op_left_assoc(o2) AndAlso op_preced(o2) <= op_preced(output)) OrElse (Not op_left_assoc(o2) AndAlso op_preced(o2) < op_preced(output)) OrElse (isOperator(o2) AndAlso (isFunction(output) OrElse isCustomFunc(output))) Then
                                     pv = True
                                 Else
                                     pv = False
@@ -180,7 +180,7 @@ Partial Public Class RPN
                         pendingAction = outType.[operator]
                     Case vTipo.num   ' Resetear la preoperacion
                         ' A number after i gets an implied '*', so "i2" becomes i*2.
-                        If (tp0 = 0 AndAlso c = 10) OrElse tp0 = vTipo.img Then
+                        If (c = 10 AndAlso tp0 <> vTipo.space AndAlso tp0 <> vTipo.Cr) OrElse tp0 = vTipo.img Then
                             Dim mcc2 As Text.RegularExpressions.MatchCollection = Text.RegularExpressions.Regex.Matches("*", pattern)
                             RPNObj.mc(RPNObj.imc + 1) = mcc2.Item(0)
                             i = i - 1               'revalida teniendo en cuenta el *
@@ -416,6 +416,7 @@ siguiente:
             Dim o As Boolean = False
             Dim vCjoClone(vCjo.Length - 1) As ComplexOld
             vCjoClone = DirectCast(vCjo.Clone, ComplexOld())
+            ReDim Preserve vCjoClone(vCjo.Length + vOutput.Length - 1)
 
             For i = 0 To vOutput.Length - 1
                 Dim myVect = vOutput(i)
@@ -545,21 +546,21 @@ siguiente:
 
 
                 ElseIf value = outType.constant Then
-                    ' Constants take slot i, which is their output position.
+                    ' Constants take slot vCjo.Length + i, past the stored numbers.
                     Select Case vOutput(i) Mod clasifStep
                         Case 0 : c = New ComplexOld(Math.E, 0)
                         Case 1 : c = New ComplexOld(Math.PI, 0)
                     End Select
-                    vCjoClone(i) = c
-                    vIndex(vIndexLen) = i
+                    vCjoClone(vCjo.Length + i) = c
+                    vIndex(vIndexLen) = vCjo.Length + i
                     vIndexLen += 1
                 ElseIf value = outType.var Then
                     myVect -= value
                     ' Removing the band and taking Mod 2500 strips the layout flag, so 45003 reads
                     ' vVarsCjos(3).
                     c = vVarsCjos(CInt(myVect Mod 2500))
-                    vCjoClone(i) = c
-                    vIndex(vIndexLen) = i
+                    vCjoClone(vCjo.Length + i) = c
+                    vIndex(vIndexLen) = vCjo.Length + i
                     vIndexLen += 1
                 ElseIf value = outType.num Then
                     myVect -= value
@@ -572,7 +573,7 @@ siguiente:
 
                 ElseIf value = outType.img Then
                     c = New ComplexOld(0, 1)
-                    vIndex(vIndexLen) = i
+                    vIndex(vIndexLen) = (myVect - value) Mod 2500
                     vIndexLen += 1
                 End If
             Next
@@ -634,6 +635,8 @@ siguiente:
                             ' recorded in HighestOp.
                             If iA < 0 OrElse index < 0 Then 'la lista alguna variable?
                                 HighestOp = op
+                                vIndexLen -= 1
+                                vIndex(vIndexLen - 1) = -1
                                 Continue For
                             End If
                             ' Once a variable has been seen, two known operands are folded only if
@@ -641,9 +644,13 @@ siguiente:
                             ' lower than it.
                             If varInStack Then 'first step of eval
                                 If HighestOp = -1 Then
+                                    vIndexLen -= 1
+                                    vIndex(vIndexLen - 1) = -1
                                     Continue For 'op ni vars
                                 ElseIf op_preced(op) < op_preced(HighestOp) Then
                                     HighestOp = op
+                                    vIndexLen -= 1
+                                    vIndex(vIndexLen - 1) = -1
                                     Continue For
                                 End If
                             End If
@@ -655,6 +662,7 @@ siguiente:
                             ' A function of a variable is left unevaluated.
                             If index < 0 Then Continue For 'function argument is a variable.
                             a = vCjoClone(index)
+                            iA = index
                         Else : Throw New Exception("Function or operator with no operand?")
                         End If
                     Else
@@ -752,6 +760,7 @@ siguiente:
                     ' shrinks to 20001 x +.
                     If ocg = 2 Then
                         vIndex(vIndexLen - 1) = iA
+                        vCjoClone(iA) = c
                         vUsedOpNum(index) = True    'Operador 2 Obsoleto (El resultado reemplazo este valor en el espacio de variables.)
                     End If
                     vOutput(iA) = outType.num + index          ' cambiar el op1 por un num
