@@ -96,14 +96,15 @@ Partial Public Class RPN
         sPatternOperator = "(?<op>[-+*/\^\!\%\(\)])"
         sPatternSpace = "(?<space>[" & sSpace & "]+)"
         sPatternRet = "(?<CR>(\r?\n)+)"
-        sPatternChars2Substitute = "(?<chars2Subst>" & Join(v2Substitute, "|") & ")"
+        sPatternChars2Substitute = "(?<chars2Subst>" & Join(Array.ConvertAll(Of String, String)(v2Substitute, Function(s As String) System.Text.RegularExpressions.Regex.Escape(s)), "|") & ")"
 
         sPatternFn = "((?i)(?<fn>" & sPatternUserFn & "))"
         sPatternConst = "((?i)(?<cte>" & RPN.sConst & "))"
         ' Every part is optional, so this alternative can match empty text.
         sPatternNumber = "(?<num>(\d+)?([.]\d+)?([eE](\s+)?[-+]?\d+)?)"
         sPatternVar = "(?<var>[a-zA-Z_]+(\w+)?)" 'vars can be one char length.
-        sPaternImg = "(?<img>" & sI & ")"
+        sI = sImag1
+        sPaternImg = "(?<img>(?!(?i:" & sPatternUserFn & "))" & sI & ")"
         'eliminando el espacio como break, esto obviaria espacios en cadenas.
         Dim vp = New String() {sPatternOperator, sPatternSpace, sPatternRet, sPaternImg, sPatternChars2Substitute, sPatternFn, sPatternConst, sPatternVar, sPatternNumber}
         pattern = "(" & Join(vp, "|") & ")"
@@ -163,7 +164,7 @@ Partial Public Class RPN
 
     End Function
     Public Shared Function isFunction(ByVal c As Integer) As Boolean
-        Return Math.Floor(c / clasifStep) = clasifStep
+        Return Math.Floor(c / clasifStep) = outType.fn / clasifStep
     End Function
 
     Public Shared Function isVariable(ByVal c As String) As Boolean
