@@ -127,7 +127,7 @@ Namespace WinDipoles
             sPatternMatrixOldOperator = "(?<MtxOp>[-+*/\^\!\^\(\)][\r?\n|\|]+)"
             sPatternSpace = "(?<space>[" & sSpace & "]+)"
             sPatternRet = "(?<CR>(\r?\n)+|\|+)"
-            sPatternChars2Substitute = "(?<chars2Subst>" & Join(v2Substitute, "|") & ")"
+            sPatternChars2Substitute = "(?<chars2Subst>" & Join(Array.ConvertAll(Of String, String)(v2Substitute, Function(x) Regex.Escape(x)), "|") & ")"
             sPatternFn = "((?i)(?<fn>" & sFunctions & "))"
             sPatternConst = "((?i)(?<cte>" & sConst & "))"
             ' Every part is optional, so this alternative can match an empty string. Regex.Matches
@@ -137,7 +137,7 @@ Namespace WinDipoles
             sPatternVar = "(?<var>(_[a-zA-Z_0-9]+|[a-zA-Z]+))"
             ' sI is inserted into the regex as written, so regex metacharacters in it change the
             ' pattern.
-            sPaternImg = "(?<img>" & sI & ")"
+            sPaternImg = "(?<img>(?!(?i:" & sFunctions & "))" & sI & ")"
             sPatternUnknown = "(?<unknown>[" & sUnknown & "]+)"
             ' At each position the first alternative that matches wins, not the longest. Operators
             ' before numbers keep "-" out of the number pattern. Functions and constants before
@@ -208,7 +208,7 @@ Namespace WinDipoles
 
         End Function
         Public Shared Function isFunction(ByVal c As Int32) As Boolean
-            Return CDbl(Math.Floor(c / 10000)) = 10000.0
+            Return Math.Floor(c / clasifStep) = outType.fn / clasifStep
         End Function
         Public Shared Function isVariable(ByVal c As String) As Boolean
             Dim mc As MatchCollection = re.Matches(c)
@@ -217,7 +217,7 @@ Namespace WinDipoles
             For i = iIni To mc(0).Groups.Count - 1
                 If mc(0).Groups(i).Length <> 0 Then Exit For
             Next
-            Dim itype As vTipo = i - iIni
+            Dim itype As vTipo = i
             If itype = vTipo.var Then Return True Else Return False
         End Function
         Public Shared Function isOperator(ByVal c As Int32) As Boolean
@@ -236,7 +236,7 @@ Namespace WinDipoles
             For i = iIni To mc(0).Groups.Count - 1
                 If mc(0).Groups(i).Length <> 0 Then Exit For
             Next
-            Dim itype As vTipo = i - iIni
+            Dim itype As vTipo = i
             If itype = vTipo.num Then Return True Else Return False
         End Function
 
@@ -309,7 +309,7 @@ Namespace WinDipoles
                                 Dim vAuxiB() As String = Split(vAuxiA(ia), "=")
                                 ' An equation with an empty left side takes its right side as the
                                 ' left side.
-                                If Trim(vAuxiB(0)).Length = 0 AndAlso vAuxiB.Length > 1 Then vAuxiB(0) = vAuxiB(1)
+                                If Trim(vAuxiB(0)).Length = 0 AndAlso vAuxiB.Length > 1 Then vAuxiB(0) = vAuxiB(1) : vAuxiB(1) = ""
                                 If vAuxiB(0).Length Then
                                     If vAuxiB.Length > 1 AndAlso Trim(vAuxiB(1)).Length Then
 
@@ -506,7 +506,7 @@ Namespace WinDipoles
                                     isv = vStack(isp - 1)
                                     isv = isv Mod 2500
 
-                                    If (op > 1 AndAlso vStack(isp - 1) < 90000 AndAlso mySY.isOperator(isv) AndAlso ((op_left_assoc(op) AndAlso op_preced(op) <= op_preced(CInt(isv))) OrElse (Not (op_left_assoc(op)) AndAlso op_preced(op) <= op_preced(isv)) OrElse (mySY.isOperator(op) AndAlso (mySY.isFunction(isv) OrElse mySY.isCustomFunc(isv))))) Then
+                                    If (op > 1 AndAlso vStack(isp - 1) < 90000 AndAlso mySY.isOperator(isv) AndAlso ((op_left_assoc(op) AndAlso op_preced(op) <= op_preced(CInt(isv))) OrElse (Not (op_left_assoc(op)) AndAlso op_preced(op) < op_preced(isv)) OrElse (mySY.isOperator(op) AndAlso (mySY.isFunction(isv) OrElse mySY.isCustomFunc(isv))))) Then
                                         ' An operator that opens a new column or row (lastOp 2500
                                         ' or 5000) must not pop operators belonging to the
                                         ' previous cell.
@@ -628,11 +628,6 @@ Namespace WinDipoles
                                     i -= 1
                                     Exit Select
                                 End If
-                                If fnModulo = statusFnModulo.fnMod Then
-                                    Array.Copy(vRelLeftP, 0, mySY.vOutput, iout, vRelLeftP.Length)
-                                    mySY.vOutput(iout) = clasifStep + posModFn : iout += 1
-                                    fnModulo = statusFnModulo.none
-                                End If
                                 ' "e" is not in the regex constant list. Only a variable token
                                 ' that is exactly "e" becomes the constant, so names such as "ex"
                                 ' stay variables.
@@ -643,6 +638,13 @@ Namespace WinDipoles
 
                                 mySY.vOutput(iout) = 40000 + lastOp + mySY.AddVar(mySY.imc) : iout += 1
                                 lastOp = outType.operator
+                                If fnModulo = statusFnModulo.fnMod Then
+                                    mySY.vOutput(iout) = clasifStep + posModFn : iout += 1
+                                    Array.Copy(vRelLeftP, 0, mySY.vOutput, iout, vRelLeftP.Length)
+                                    Array.Copy(vMod, 0, mySY.vMtx, iout, vRelLeftP.Length)
+                                    iout += vRelLeftP.Length
+                                    fnModulo = statusFnModulo.none
+                                End If
 
 
                             ' A row break after an operator starts a new matrix; otherwise it
@@ -954,7 +956,8 @@ Namespace WinDipoles
                                 Case 22 : cj2 = ComplexOld.op_Exponent(cj1, 0.5)
                                 Case 23 : cj2 = ComplexOld.opLn(cj1)
                                 Case 24 : cj2 = ComplexOld.opCos(cj1) / ComplexOld.opSin(cj1)
-                                Case 25 : cj2 = 1.0# / (ComplexOld.opCosH(cj1))
+                                Case 25 : cj2 = 1.0# / (ComplexOld.opSin(cj1))
+                                Case 26 : cj2.Re = Math.Atan2(cj1.Im, cj1.Re)
 
                                 ' The first mod entry stores the argument's real part in dbMod and
                                 ' yields it. dbMod is then set as dbModuloInOperations on the
@@ -988,7 +991,7 @@ Namespace WinDipoles
                         iStack -= clasifStep * 4
                         ' A variable with no value is taken as the polynomial from
                         ' PolyOld.GetPolyomial, so the result stays in terms of that variable.
-                        If iStack < vVarsMtx.Length Then vectempPolyOld(i) = New PolyOld(vVarsMtx(iStack).vVect(0).vPoly(0)) _
+                        If iStack < vVarsMtx.Length AndAlso vVarsMtx(iStack) Is Nothing = False Then vectempPolyOld(i) = New PolyOld(vVarsMtx(iStack).vVect(0).vPoly(0)) _
                           Else vectempPolyOld(i) = PolyOld.GetPolyomial(iStack)
                         psFirst = vectempPolyOld(i)
 
@@ -1159,7 +1162,8 @@ Namespace WinDipoles
 
                                 Case 23 : cj2 = ComplexOld.opLn(cj1)
                                 Case 24 : cj2 = ComplexOld.opCos(cj1) / ComplexOld.opSin(cj1)
-                                Case 25 : cj2 = 1.0# / ComplexOld.opCosH(cj1)
+                                Case 25 : cj2 = 1.0# / ComplexOld.opSin(cj1)
+                                Case 26 : cj2.Re = Math.Atan2(cj1.Im, cj1.Re)
 
                                 Case 27 'ROOTS
                                     retMtx = FunctionsOld.opRoots_DurandKernelOld(psArg1.vVect(0))
@@ -1219,7 +1223,7 @@ Namespace WinDipoles
                             ' via PolyOld.GetPolyomial.
                             If iVarIndex < vVarsMtx.Length = False OrElse vVarsMtx(iVarIndex) Is Nothing Then
                                 If flNewOp Then
-                                    VectempMatrix(i).setRowAndCol(iRow, iCol)
+                                    VectempMatrix(i) = retMtx : retMtx.setRowAndCol(iRow, iCol)
                                     retMtx.vVect(iRow).vPoly(iCol) = PolyOld.GetPolyomial(iVarIndex)
                                 Else
 
@@ -1232,7 +1236,7 @@ Namespace WinDipoles
 
 
                                 If flNewOp AndAlso iStack < clasifStep \ 2 Then
-                                    VectempMatrix(i).setRowAndCol(iRow, iCol)
+                                    VectempMatrix(i) = retMtx : retMtx.setRowAndCol(iRow, iCol)
                                     retMtx.vVect(iRow).vPoly(iCol) = New PolyOld(vVarsMtx(iVarIndex).vVect(0).vPoly(0))
                                 Else
                                     VectempMatrix(i) = New MatrixOld(vVarsMtx(iVarIndex))
@@ -1429,7 +1433,8 @@ Namespace WinDipoles
 
                                 Case 23 : cj2 = ComplexOld.opLn(cj1)
                                 Case 24 : cj2 = ComplexOld.opCos(cj1) / ComplexOld.opSin(cj1)
-                                Case 25 : cj2 = 1.0# / ComplexOld.opCosH(cj1)
+                                Case 25 : cj2 = 1.0# / ComplexOld.opSin(cj1)
+                                Case 26 : cj2.Re = Math.Atan2(cj1.Im, cj1.Re)
 
                                 Case 27 'ROOTS
                                     retMtx = FunctionsOld.opRoots_DurandKernelOld(psArg1.vVect(0))
@@ -1489,7 +1494,7 @@ Namespace WinDipoles
                             Dim iVarIndex As Int32 = iStack Mod 2500
                             If iVarIndex < vVarsMtx.Length = False OrElse vVarsMtx(iVarIndex) Is Nothing Then
                                 If flNewOp Then
-                                    VectempMatrix(i).setRowAndCol(iRow, iCol)
+                                    VectempMatrix(i) = retMtx : retMtx.setRowAndCol(iRow, iCol)
                                     VectempMatrix(i).vVect(iRow).vPoly(iCol) = (PolyOld.GetPolyomial(iVarIndex))
                                     retMtx = VectempMatrix(i)
                                 Else
@@ -1503,7 +1508,7 @@ Namespace WinDipoles
 
 
                                 If flNewOp AndAlso iStack < clasifStep \ 2 Then
-                                    VectempMatrix(i).setRowAndCol(iRow, iCol)
+                                    retMtx.setRowAndCol(iRow, iCol)
                                     retMtx.vVect(iRow).vPoly(iCol) = New PolyOld(vVarsMtx(iVarIndex).vVect(0).vPoly(0))
                                     VectempMatrix(i) = retMtx
                                 Else
