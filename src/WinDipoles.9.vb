@@ -32,7 +32,7 @@ Partial Public Class Windipoles
                     If vFr(i)(j) Is Nothing Then Continue For
                     ' Only panels whose left edge is at or right of the band's start are moved.
                     If vFr(i)(j).Location.X < rc.X Then Continue For
-                    vFr(i)(j).Location = New Point(vFr(i)(j).Location.X + 60, vFr(i)(j).Location.Y)
+                    vFr(i)(j).Location = New Point(vFr(i)(j).Location.X + x, vFr(i)(j).Location.Y)
                 Next
             End If
             Try
