@@ -167,11 +167,11 @@ Partial Public Class Windipoles
                     Exit For
                 End If
             Next
-            ' On an exception the function falls through and returns DialogResult.None, which
-            ' FormClosing does not treat as Cancel.
             Return DialogResult.Yes
         Catch ex As Exception
             dlg_Log.logfile(ex, "")
+            ' On an exception the user decides; Cancel keeps the form open.
+            Return MessageBox.Show(ex.Message, "Network not saved.", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation)
         End Try
     End Function
 
@@ -402,8 +402,8 @@ Partial Public Class Windipoles
     End Sub
     Public Sub Dsp2()
         Static bInDsp As Boolean
+        If bInDsp Then Exit Sub
         Try
-            If bInDsp Then Exit Sub
             If bInit = False Then Exit Sub
             ToolTip1.Active = False
             Timer2.Stop()
@@ -453,8 +453,8 @@ Partial Public Class Windipoles
     Public Sub initOverlap()
         Static bsen As Boolean = False
         Dim i As Integer
+        If bsen Then Exit Sub
         Try
-            If bsen Then Exit Sub
             bsen = True
 
             ' The menu is rebuilt only for the circuit shown in the selected tab.
