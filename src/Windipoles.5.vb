@@ -229,8 +229,9 @@ Partial Public Class Windipoles
         vRLC(curCirc) = c.rlc
         vExtras(curCirc) = c.vExtras
         If curCirc >= vFr.Length Then
-            ReDim vFr(curCirc)
+            ReDim Preserve vFr(curCirc)
             ReDim vFr(curCirc)(-1)
+            If vLb.Length <= curCirc Then ReDim Preserve vLb(curCirc)
             ReDim vLb(curCirc)(-1)
         End If
         vFr(curCirc) = c.vFres
@@ -329,7 +330,7 @@ Partial Public Class Windipoles
             Else
                 SaveFileDialog1.FileName = fileName(curCirc)
             End If
-            s = aStrCircuito()
+            s = C_Panel.aStrCircuitRLC(vRLC(curCirc), vExtras(curCirc), vFr(curCirc), vLb(curCirc))
             Dim ap() As String
             ap = Split(System.Windows.Forms.Application.ExecutablePath, "\")
             ReDim Preserve ap(ap.Length - 2)
@@ -383,7 +384,7 @@ Partial Public Class Windipoles
             MenuStrip1_Update()
             Dim p() As String = Split(OpenFileDialog1.FileName, "\")
             If p.Length > 1 Then
-                ReDim Preserve p(p.Length - 1)
+                ReDim Preserve p(p.Length - 2)
                 rutaenCurso = Join(p, "\")
             End If
         Catch ex As Exception
