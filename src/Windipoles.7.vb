@@ -107,9 +107,9 @@ Partial Public Class Windipoles
                     ReDim Preserve iWheelA(index)
                     ReDim Preserve iWheelB(index)
                     ReDim Preserve vLb(index)
-                    ' index is always Count - 1 here, so the current circuit becomes the last
-                    ' remaining tab.
-                    curCirc = IIf(index < wd.TabControl1.TabPages.Count, index, wd.TabControl1.TabPages.Count - 1)
+                    ' The selected page keeps its index, so the current circuit stays at CirToKeep,
+                    ' or becomes the last remaining tab if that index is gone.
+                    curCirc = IIf(CirToKeep < wd.TabControl1.TabPages.Count, CirToKeep, wd.TabControl1.TabPages.Count - 1)
                     ReDim Preserve pnlMrk(index)
                     ReDim Preserve pnlMrkB(index)
                     ReDim Preserve vMrk2(index)
@@ -121,11 +121,12 @@ Partial Public Class Windipoles
                         If index = CirToKeep Then
                         Else
                             ' curCirc is moved to each other tab in turn because ArefilesSaved is
-                            ' called with it. A Cancel exits with curCirc on that tab and nothing
+                            ' called with it. A Cancel restores curCirc and exits with nothing
                             ' removed.
                             curCirc = index
                             drOther = ArefilesSaved(curCirc)
                             If drOther = DialogResult.Cancel Then
+                                curCirc = icurCircz
                                 Exit Sub
                             End If
                         End If
@@ -274,7 +275,7 @@ Partial Public Class Windipoles
 
                 ' StartFr is never set below 100. When the limit is hit, the start is pinned at
                 ' 100 and the half-span is taken from StopFr - 100.
-                If fr1 - delta < 100 Then
+                If fr0 - Fdelta < 100 Then
                     delteF = vExtras(curCirc).StopFr - 100
                     If delta < 0 Then
                         Fdelta = Math.Abs(0.95 * delteF / 2)
@@ -532,10 +533,11 @@ Partial Public Class Windipoles
                     s = wd.TabControl1.TabPages(curCirc).Text
                     ' The tab title is drawn before the margin translation, 5 units from the top
                     ' edge.
-                    e.Graphics.DrawString(s, New Drawing.Font("Arial", 11, FontStyle.Regular), Brushes.Black, 0, 5)
+                    Using fnt As New Drawing.Font("Arial", 11, FontStyle.Regular)
+                        e.Graphics.DrawString(s, fnt, Brushes.Black, 0, 5)
+                    End Using
                     e.Graphics.TranslateTransform(dlgPageSet.PageSettings.Margins.Left, dlgPageSet.PageSettings.Margins.Top)
                     Dim rec As New Rectangle(0, 0, pageWidth, pageHeight)
-                    Dim pe As New PaintEventArgs(e.Graphics, rec)
                     For Each ctl As Control In panel1.Controls
                         If TypeOf ctl Is C_Label Then
                             Dim lb As C_Label
@@ -553,7 +555,7 @@ Partial Public Class Windipoles
                     Next
 
                     ' The network is drawn after the labels, so it is painted over them.
-                    Windipoles.panel1.pinta(Me, pe, True, False)
+                    Windipoles.panel1.pinta(Me, New PaintEventArgs(e.Graphics, rec), True, False)
 
             End Select
             Application.DoEvents()
