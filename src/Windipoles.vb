@@ -133,7 +133,7 @@ Partial Public Class Windipoles
     ''' is locked, and a locked window stops repainting until it is unlocked.
     ''' </summary>
     <DllImport("user32.dll", EntryPoint:="LockWindowUpdate")> _
-    Private Shared Function LockWindowUpdate(ByRef hWnd As Integer) As Boolean
+    Private Shared Function LockWindowUpdate(ByVal hWnd As Integer) As Boolean
     End Function
 
 End Class
