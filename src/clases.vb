@@ -199,7 +199,7 @@ Public Class C_Marker2
             New Point(x - d, y - d),
             New Point(x + d, y - d)
         }
-        rct = New Rectangle(x - d, y - d, Math.Abs(d), Math.Abs(d))
+        rct = New Rectangle(x - Math.Abs(d), Math.Min(y, y - d), 2 * Math.Abs(d), Math.Abs(d))
         triangleDsp.AddPolygon(ptTri)
         setStrTip()
         Return strTip
@@ -216,7 +216,7 @@ Public Class C_Marker2
             New Point(x - d, y - d),
             New Point(x + d, y - d)
         }
-        rct = New Rectangle(x - d, y - d, Math.Abs(d), Math.Abs(d))
+        rct = New Rectangle(x - Math.Abs(d), Math.Min(y, y - d), 2 * Math.Abs(d), Math.Abs(d))
         triangleDsp.AddPolygon(ptTri)
         setStrTip()
         Return strTip
@@ -235,14 +235,15 @@ Public Class C_Marker2
             New Point(x - d, y - d),
             New Point(x + d, y - d)
         }
-        rct = New Rectangle(x - d, y - d, Math.Abs(d), Math.Abs(d))
+        rct = New Rectangle(x - Math.Abs(d), Math.Min(y, y - d), 2 * Math.Abs(d), Math.Abs(d))
         triangleDsp.AddPolygon(ptTri)
         setStrTip()
         Return strTip
     End Function
     Public Sub drawGrPath(gr As Graphics)
-        Dim p As New Pen(clr)
-        gr.DrawPath(p, triangleDsp)
+        Using p As New Pen(clr)
+            gr.DrawPath(p, triangleDsp)
+        End Using
     End Sub
     Private Sub setStrTip()
         Dim s As String = ""
