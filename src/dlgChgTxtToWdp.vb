@@ -121,7 +121,7 @@ Public Class dlgChgTxtToWdp
             End If
 
         Catch ex As Exception
-
+            MsgBox("Conversion aborted: " & ex.Message)
         Finally
 
             ' re enable the controls
@@ -194,6 +194,7 @@ Public Class dlgChgTxtToWdp
             End If
 
         Catch ex As Exception
+            MsgBox("Unable to read the folder: " & ex.Message)
 
         End Try
 
