@@ -73,6 +73,7 @@ Public Class dlg_Bessel
             doCancel()
             Dim nHist As Integer = iniHist
         End If
+        Dim sBefore As String = My.Forms.Windipoles.aStrCircuito()
         ' S < 2 covers low pass, high pass and stop band. Band pass goes through
         ' Add_PassBand_Bessel, which calls the same AddBessel.
         If S < 2 Then
@@ -98,6 +99,7 @@ Public Class dlg_Bessel
                 bRes = True
             End If
         End If
+        If Not bRes Then My.Forms.Windipoles.parseCircuitoDsp(sBefore)
         Windipoles.wd.DSP()
         Return bRes
     End Function
@@ -223,6 +225,7 @@ Public Class dlg_Bessel
             If bInside Then Exit Sub
             bInside = True
             If Not bInit Then Exit Sub
+            nHist = S
             Dim b() As Boolean = {rbLP.Checked, rbHP.Checked, rbPB.Checked, rbSB.Checked}
             Dim ix As Integer = Array.IndexOf((b), True)
             If ix < 0 Then Throw New Exception("Couldn't find filter type")
@@ -247,6 +250,10 @@ Public Class dlg_Bessel
                 lbldB1.Text = "dB"
                 lbldB2.Text = "dB"
                 tbF2.Text = cpytb(1)
+                If nHist <> -100 AndAlso nHist <> 1 AndAlso nHist <> -1 Then
+                    tbdB1.Text = cpytb(2)
+                    tbdB2.Text = cpytb(3)
+                End If
                 tbdB1.ReadOnly = False
                 tbdB2.ReadOnly = False
             Else
@@ -418,7 +425,7 @@ Public Class dlg_Bessel
                     Dim nj As String = (epsilon * epsilon).ToString(us) & "*(" & sCn(i) & ")^2"
                     Dim sExpr = "10*log10(1+" & nj & ")"
 
-                    sExpr = Replace(sExpr, "w", "(" & (F(2) / F(1)).ToString(us) & ")")
+                    sExpr = Replace(sExpr, "w", "(" & (Math.Max(F(1), F(2)) / Math.Min(F(1), F(2))).ToString(us) & ")")
                     Dim rpn1 As RPN = RPN.parse(sExpr, True)
                     Dim aa2 As Double = CDbl(rpn1.eval.Re)
 
@@ -536,6 +543,9 @@ Public Class dlg_Bessel
                         Return False
                     End If
                 End If
+                ' Every filter type ends up limited to orders 2 through 9. sCn holds entries only
+                ' up to index 9.
+                If N > 9 OrElse N < 2 Then Windipoles.wd.DspMsg("Please enter a value for N from 2 to 9", "Red") : Return False
                 Dim x As Integer
 
                 Dim r0 As Point
@@ -550,9 +560,6 @@ Public Class dlg_Bessel
                 Dim ubFr As Integer = Windipoles.vFr(Windipoles.curCirc).Length
                 ReDim Preserve Windipoles.vFr(Windipoles.curCirc)(ubFr)
                 Dim pnts() As Point = {New Point(r0.X, r0.Y), New Point(0, 0)}
-                ' Every filter type ends up limited to orders 2 through 9. sCn holds entries only
-                ' up to index 9.
-                If N > 9 OrElse N < 2 Then Return False
 
                 ' Picks the index of the smaller of A(1) and A(2).
                 Dim ubAplha As Integer = IIf((A(2) > A(1)), 1, 2)
@@ -569,7 +576,7 @@ Public Class dlg_Bessel
                         ' For low/high pass without an exact 3 dB entry, the reference is scaled
                         ' back to the 3 dB point: fRef = F / (10^(0.1·A) - 1)^(1/(2N)). Example:
                         ' F=1 kHz, A=6 dB, N=3 gives fRef ≈ 833 Hz.
-                        If S = -3 Then Fcut = F(1) + f0 : fRef = F(1) Else fRef = F(ubAplha) / (Math.Pow(10.0, 0.1 * A(ubAplha)) - 1) ^ (0.5 / N)
+                        If S = -3 Then Fcut = F(1) + f0 / (2 * Math.PI) : fRef = F(1) Else fRef = F(ubAplha) / (Math.Pow(10.0, 0.1 * A(ubAplha)) - 1) ^ (0.5 / N)
                     End If
                 End If
 
@@ -945,7 +952,7 @@ Public Class dlg_Bessel
                 For x = p.Length - 1 To 0 Step -1
                     If p(x) Is Nothing Then Continue For
                     Try
-                        If S <> 3 Then
+                        If S <> -3 Then
                             p(x).Location = New Point(p(x).Location.X - Windipoles.ln + 4, p(x).Location.Y)
                         Else
                             p(x).Location = New Point(p(x).Location.X + 4, p(x).Location.Y)
@@ -956,8 +963,8 @@ Public Class dlg_Bessel
                     End Try
                 Next
 
-                ' Replaces the current circuit's whole panel list with p.
-                Windipoles.vFr(Windipoles.curCirc) = p
+                ' Keeps the circuit's earlier panels and adds p after them.
+                Windipoles.vFr(Windipoles.curCirc) = Windipoles.vFr(Windipoles.curCirc).Take(ubFr).Concat(p).ToArray()
 
                 C_Pt.recrearC_Pt()
                 C_RLC.deselectAll(Windipoles.vRLC(Windipoles.curCirc))
@@ -1002,9 +1009,10 @@ Public Class dlg_Bessel
             Catch ex As Exception
                 dlg_Log.logfile(ex, "")
                 Dim st As String = ex.ToString
+                Return False
             End Try
             ' Returns True whenever N ≥ 1 and no early Return False ran. Exceptions inside the
-            ' main Try are only logged.
+            ' main Try are logged and return False.
             Return True
         End If
     End Function
@@ -1063,7 +1071,7 @@ Public Class dlg_Bessel
     Public Function get_Fc_BW() As Boolean
         Dim fCenter As Double = F(1)
         Dim bw As Double = F(2)
-        Dim fLow, fHigh As Double
+        Dim fLow As Double = A(1), fHigh As Double = A(2)
         If Not fLow * fHigh = 0.0 Then
             fCenter = (fLow + fHigh) / 2.0
             bw = Math.Abs(fHigh - fLow)
