@@ -718,7 +718,7 @@ XX:
                 RLC = C_RLC.getRLCByID(res.id_RLC(L))
                 If RLC IsNot Nothing Then
                     For c = 0 To vRLC_C.Length - 1 'choque entre los RLC y las C
-                        If vRLC_C(c).ID = RLC.ID AndAlso vRLC_C(c).iNode.Length Then
+                        If vRLC_C(c).ID = RLC.ID AndAlso vRLC_C(c).iNode.Length > 1 Then
                             Dim n1, n2 As Int32
                             n1 = vRLC_C(c).iNode(0)
                             n2 = vRLC_C(c).iNode(1)
@@ -726,14 +726,14 @@ XX:
                                 Dim zz = n2 : n2 = n1 : n1 = zz
                             End If
                             Dim sData As String = String.Format("{0}/{1}", n1.ToString(), n2.ToString())
-                            ' FindString returns -1 when the text is not found, which clears the
+                            ' FindStringExact returns -1 when the text is not found, which clears the
                             ' selection.
-                            cbC.SelectedIndex = cbC.FindString(sData)
+                            cbC.SelectedIndex = cbC.FindStringExact(sData)
                             Exit For
                         ElseIf vRLC_C(c).ID = RLC.ID Then
-                            ' A part with no nodes gets a two-slot array (both 0), so later reads
+                            ' A part with fewer than two nodes gets a two-slot array (missing ones 0), so later reads
                             ' of iNode(0) and iNode(1) stay in range.
-                            ReDim vRLC_C(c).iNode(1)
+                            ReDim Preserve vRLC_C(c).iNode(1)
                         End If
                     Next
 
@@ -741,7 +741,7 @@ XX:
                 RLL = C_RLC.getRLCByID(res.id_RLC(1 - L))
                 If RLL IsNot Nothing Then
                     For c = 0 To vRLC_L.Length - 1
-                        If vRLC_L(c).ID = RLL.ID AndAlso vRLC_L(c).iNode.Length Then 'hallamos el nodo
+                        If vRLC_L(c).ID = RLL.ID AndAlso vRLC_L(c).iNode.Length > 1 Then 'hallamos el nodo
                             Dim n1, n2 As Int32
                             n1 = vRLC_L(c).iNode(0)
                             n2 = vRLC_L(c).iNode(1)
@@ -749,10 +749,10 @@ XX:
                                 Dim zz = n2 : n2 = n1 : n1 = zz
                             End If
                             Dim sData As String = String.Format("{0}/{1}", n1.ToString(), n2.ToString())
-                            cbL.SelectedIndex = cbL.FindString(sData)
+                            cbL.SelectedIndex = cbL.FindStringExact(sData)
                             Exit For
                         ElseIf vRLC_L(c).ID = RLL.ID Then
-                            ReDim vRLC_L(c).iNode(1)
+                            ReDim Preserve vRLC_L(c).iNode(1)
                         End If
                     Next
 
@@ -805,7 +805,7 @@ XX:
 
         Dim resLc As C_RLC = C_RLC.getRLCByID(ID_vRLC(L))
         Dim resLL As C_RLC = C_RLC.getRLCByID(ID_vRLC(1 - L))
-        If resLc.tipo = enum_RLC.L Then
+        If resLc IsNot Nothing AndAlso resLc.tipo = enum_RLC.L Then
             Dim zz As Int64 = ID_vRLC(0)
             ID_vRLC(0) = ID_vRLC(1)
             ID_vRLC(1) = zz
@@ -830,15 +830,15 @@ XX:
         Dim indLL As Int32 = -1
 
         For indL = 0 To vRLC_L.Length - 1
-            If resLL.ID = vRLC_L(indL).ID Then
+            If resLL IsNot Nothing AndAlso resLL.ID = vRLC_L(indL).ID Then
                 indLL = indL
                 Exit For
             End If
         Next
         If indC > -1 AndAlso indLL > -1 Then
-            ' Uses the vRLC_C/vRLC_L indexes as combo box indexes. See the note on vRLC_C.
-            cbC.SelectedIndex = indC
-            cbL.SelectedIndex = indLL
+            ' Maps the vRLC_C/vRLC_L indexes to combo box indexes. See the note on vRLC_C.
+            cbC.SelectedIndex = comboIndex(vRLC_C, indC)
+            cbL.SelectedIndex = comboIndex(vRLC_L, indLL)
             tbCvalue.Text = resLc.aStrValue
             tbLvalue.Text = resLL.aStrValue
         Else
@@ -846,6 +846,14 @@ XX:
         End If
 
     End Sub
+    Private Function comboIndex(v() As C_RLC, i As Int32) As Int32
+        If v(i).iNode.Length < 2 Then Return -1
+        Dim n As Int32 = 0
+        For k As Int32 = 0 To i - 1
+            If v(k).iNode.Length > 1 Then n += 1
+        Next
+        Return n
+    End Function
     Private Sub cbL_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbL.SelectedIndexChanged
         ' Re-entry guard. dblClick sets SelectedIndex on this same combo box.
         Static bBlock As Boolean = False
@@ -854,7 +862,7 @@ XX:
             bBlock = True
             If cbL.SelectedIndex > -1 Then
                 tbL1.Text = cbL.Items(cbL.SelectedIndex)
-                dblClick(False, True)
+                dblClick(True, False)
                 ' Refreshes the reactances for the newly selected part.
                 tbLCvalue_TextChanged(Nothing, Nothing)
             End If
@@ -874,7 +882,7 @@ XX:
             bBlock = True
             If cbC.SelectedIndex > -1 Then
                 tbC1.Text = cbC.Items(cbC.SelectedIndex)
-                dblClick(False, True)
+                dblClick(True, False)
                 tbLCvalue_TextChanged(Nothing, Nothing)
             End If
 
