@@ -241,6 +241,7 @@ Public Class dlg_Link
                 rlcC.value = C
 
                 tbCvalue.Text = rlcC.aStrValue
+                C *= 1.0E-12
 
             Else
                 ' up-date value of L
