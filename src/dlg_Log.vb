@@ -19,10 +19,13 @@ Public Class dlg_Log
             ' OK replaces the whole file with the text box, so any lines beyond those loaded are
             ' dropped.
             Dim fs As FileStream = New FileStream(path, FileMode.Create, FileAccess.Write, FileShare.Read)
+            Try
             Dim writer As StreamWriter = New StreamWriter(fs)
             writer.Write(TextBox1.Text)
             writer.Close()
-            fs.Close()
+            Finally
+                fs.Close()
+            End Try
 
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
@@ -50,6 +53,7 @@ Public Class dlg_Log
             msgout += msg & vbCrLf
 
             Dim fs As FileStream = New FileStream(path, FileMode.Append, FileAccess.Write, FileShare.Read)
+            Try
             ' The size is checked before writing, so the entry that crosses 100000 bytes still
             ' goes in, and the next one truncates the file.
             If fs.Length > 100000 Then
@@ -60,7 +64,9 @@ Public Class dlg_Log
             Dim writer As StreamWriter = New StreamWriter(fs)
             writer.Write(msgout)
             writer.Close()
-            fs.Close()
+            Finally
+                fs.Close()
+            End Try
 
         Catch ex1 As Exception
             MessageBox.Show("Error while trying to write into logfile." & vbCrLf & ex1.ToString)
