@@ -24,7 +24,11 @@ Public Class dlg_Marker2
         For i = 0 To vcb.Length - 1
             If Not vcb(i) Is Nothing Then
                 ReDim Preserve Windipoles.vMrk2(Windipoles.curCirc)(n)
-                Windipoles.vMrk2(Windipoles.curCirc)(n) = vcb(i)
+                Windipoles.vMrk2(Windipoles.curCirc)(n) = New C_Marker2
+                Windipoles.vMrk2(Windipoles.curCirc)(n).clr = vcb(i).clr
+                Windipoles.vMrk2(Windipoles.curCirc)(n).param = vcb(i).param
+                Windipoles.vMrk2(Windipoles.curCirc)(n).trace = vcb(i).trace
+                Windipoles.vMrk2(Windipoles.curCirc)(n).bDsp = vcb(i).bDsp
                 Windipoles.vMrk2(Windipoles.curCirc)(n).Fr = vcb(i).FrFrom
                 Windipoles.vMrk2(Windipoles.curCirc)(n).FrFrom = vcb(i).FrFrom
                 vcb(i).Fr = 0
@@ -46,14 +50,16 @@ Public Class dlg_Marker2
     End Sub
 
     Private Sub dlg_Marker2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        ' bInit is set before the rows are filled. Frequency text written by setRowFromVcb
-        ' therefore also passes through getFr2.
-        bInit = True
-        If Windipoles.vMrk2.Length <> 0 Then
+        ' bInit is set after the rows are filled, so frequency text written by setRowFromVcb
+        ' during load does not pass through getFr2.
+        If Windipoles.vMrk2.Length > Windipoles.curCirc AndAlso Not Windipoles.vMrk2(Windipoles.curCirc) Is Nothing Then
             RedimvMrk2(Windipoles.vMrk2(Windipoles.curCirc).Length - 1)
         Else
-            RedimvMrk2(Windipoles.vMrk2(Windipoles.curCirc).Length - 1)
+            If Windipoles.vMrk2.Length <= Windipoles.curCirc Then ReDim Preserve Windipoles.vMrk2(Windipoles.curCirc)
+            ReDim Preserve Windipoles.vMrk2(Windipoles.curCirc)(-1)
+            RedimvMrk2(-1)
         End If
+        bInit = True
     End Sub
     Public Sub RedimvMrk2(ByVal newDim As Integer)
         Dim i As Integer
@@ -83,8 +89,8 @@ Public Class dlg_Marker2
             ' Rows.Add raises RowsAdded, which reads vcb(i), so vcb(i) must be filled before this
             ' call.
             DataGridView1.Rows.Add()
-            setRowParam(i, vcb(i).param)
             setRowFromVcb(i)
+            setRowParam(i, vcb(i).param)
         Next
         numerar()
     End Sub
@@ -317,6 +323,7 @@ Public Class dlg_Marker2
         ' untouched.
         If fb Then Return ""
         fb = True
+        Dim prev As Decimal = dec
         dec = 0
         Try
             Dim dt As DataGridViewTextBoxCell = item
@@ -356,7 +363,9 @@ Public Class dlg_Marker2
                 r = (Math.Round(CDbl(dec) / 1000000000, 2)).ToString(us) & "G"
             End If
         Catch ex As Exception
-
+            dec = prev
+            r = CStr(item.EditedFormattedValue)
+            dlg_Log.logfile(ex, "")
         Finally
             fb = False
         End Try
