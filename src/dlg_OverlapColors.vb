@@ -43,6 +43,7 @@ Public Class dlg_OverlapColors
                 Dim img As New Bitmap(45, 15, Imaging.PixelFormat.Format32bppRgb)
                 Dim g As Graphics = Graphics.FromImage(img)
                 g.Clear(clr)
+                g.Dispose()
                 With DataGridView1
                     .Rows.Add()
                     .Rows(k).Cells(0).Value = wd.TabControl1.TabPages(k).Text
@@ -64,7 +65,10 @@ Public Class dlg_OverlapColors
                         Dim img As New Bitmap(45, 15, Imaging.PixelFormat.Format32bppRgb)
                         Dim g As Graphics = Graphics.FromImage(img)
                         g.Clear(.Color)
+                        g.Dispose()
+                        Dim oldImg As Image = TryCast(DataGridView1.Rows(rowIndx).Cells(1).Value, Image)
                         DataGridView1.Rows(rowIndx).Cells(1).Value = img
+                        If oldImg IsNot Nothing Then oldImg.Dispose()
                         clrs(rowIndx) = .Color
                         ' Applying at once redraws the circuits before OK is pressed.
                         Apply()
