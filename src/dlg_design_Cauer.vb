@@ -79,6 +79,7 @@ Public Class dlg_design_Cauer
             doCancel()
             iAux = iniHist
         End If
+        Dim sBefore As String = Windipoles.aStrCircuito()
         If S < 2 Then
             ' The selection index read before the ladder is added is written back before the
             ' circuit text is parsed again.
@@ -104,6 +105,7 @@ Public Class dlg_design_Cauer
                 DoApply = True
             End If
         End If
+        If Not DoApply Then Windipoles.parseCircuitoDsp(sBefore)
         Windipoles.wd.DSP()
     End Function
 
@@ -269,6 +271,7 @@ Public Class dlg_design_Cauer
             Dim bType() As Boolean = {rbLP.Checked, rbHP.Checked, rbPB.Checked, rbSB.Checked}
             Dim i As Integer = Array.IndexOf(bType, True)
             If i < 0 Then Throw New Exception("Couldn't find filter type")
+            index = S
             If i = 0 Then S = 1
             If i = 1 Then S = -1
             If i = 2 Then S = 2
@@ -285,6 +288,10 @@ Public Class dlg_design_Cauer
                 lbldB2.Text = "dB"
                 ' Restores the low/high-pass stop frequency kept in cpytb.
                 tbF2.Text = cpytb(1)
+                If index <> -100 AndAlso index <> 1 AndAlso index <> -1 Then
+                    tbdB1.Text = cpytb(2)
+                    tbdB2.Text = cpytb(3)
+                End If
                 tbdB1.ReadOnly = False
                 tbdB2.ReadOnly = False
             Else
@@ -427,6 +434,8 @@ Public Class dlg_design_Cauer
                 sTxt = Mid(sTxt, 1, mFound.Index())
                 If Double.TryParse(sTxt, NumberStyles.Float, us, dBIn) = False Then Return
                 tbdB1.Text = sTxt
+            Else
+                Double.TryParse(sTxt, NumberStyles.Float, us, dBIn)
             End If
             sTxt = tbdB2.Text
             mFound = Regex.Match(sTxt, "[G|M|K]", RegexOptions.IgnoreCase)
@@ -630,6 +639,7 @@ Public Class dlg_design_Cauer
                 If (w * Q0) = 0 OrElse wl * wh = 0 Then Return Nothing
             End If
             i = 0
+            If N > 9 OrElse N < 2 Then Return False  ' solo se dispone de formulas para n entre 2 y 9
 
             pt1 = Windipoles.desplazarRLC_src(0, 0)
             pt2 = New Point(0, 0)
@@ -641,12 +651,12 @@ Public Class dlg_design_Cauer
             pt1 = Windipoles.desplazarRLC_load(i - pt2.X, 0)
 
             pos = Windipoles.vFr(Windipoles.curCirc).Length
+            Dim vFrOld() As C_Resonance_Panel = Windipoles.vFr(Windipoles.curCirc)
             ReDim Preserve Windipoles.vFr(Windipoles.curCirc)(Windipoles.vFr(Windipoles.curCirc).Length)
 
             ReDim pcb(1)
             pcb(0) = New Point(pt1.X, pt1.Y)
             pcb(1) = New Point(0, 0)
-            If N > 9 OrElse N < 2 Then Return False  ' solo se dispone de formulas para n entre 2 y 9
 
             tbN.Text = N.ToString
             ' j indexes the smaller of A(1) and A(2), taking A(2) on a tie. The next line gives
@@ -660,7 +670,7 @@ Public Class dlg_design_Cauer
                 If pos > -1 AndAlso Not S = -3 Then
                     wc = F(pos)
                 ElseIf S = -3 Then
-                    Fcut = F(1) + w
+                    Fcut = F(1) + w / (2 * Math.PI)
                     wc = F(1)
                 Else
                     wc = F(j) / (Math.Pow((10 ^ (0.1 * A(j))) - 1, 0.5 / N)) 'si no se ha recalculado el Qc en funcion del ancho de banda Fc1=Fc2/[10^(0.1*pbrpb2)-1]^(1/(2*N))
@@ -1122,7 +1132,7 @@ Public Class dlg_design_Cauer
             For i = pR.Length - 1 To 0 Step -1
                 If pR(i) IsNot Nothing Then
                     Try
-                        If Not S = 3 Then
+                        If Not S = -3 Then
                             pR(i).Location = New Point(pR(i).Location.X - 1 * Windipoles.ln + 4, pR(i).Location.Y)
                         Else
                             pR(i).Location = New Point(pR(i).Location.X + 4, pR(i).Location.Y)
@@ -1135,9 +1145,9 @@ Public Class dlg_design_Cauer
                     End Try
                 End If
             Next
-            ' The panel list of the circuit is replaced wholesale, so entries added to vFr earlier
-            ' in this method do not survive.
-            Windipoles.vFr(Windipoles.curCirc) = pR
+            ' The circuit's earlier panels are kept and pR is added after them. Entries added to
+            ' vFr earlier in this method do not survive.
+            Windipoles.vFr(Windipoles.curCirc) = vFrOld.Concat(pR).ToArray()
             C_Pt.recrearC_Pt()
             C_RLC.deselectAll(Windipoles.vRLC(Windipoles.curCirc))
             ' Reads the load position with a zero shift, then moves the load horizontally to
@@ -1187,6 +1197,7 @@ Public Class dlg_design_Cauer
         Catch ex As Exception
             dlg_Log.logfile(ex, "")
             Dim sErr As String = ex.ToString
+            Return False
         End Try
         Return True
     End Function
@@ -1254,6 +1265,8 @@ Public Class dlg_design_Cauer
         Dim fc, bw, low, high As Double
         fc = F(1)
         bw = F(2)
+        low = A(1)
+        high = A(2)
         If Not (low * high) = 0 Then
             fc = (low + high) / 2
             bw = Math.Abs(high - low)
