@@ -61,6 +61,7 @@ Public Class dlg_design_Chebyshev_2
         ' This is captured after the undo, so the selection is restored to the state the new
         ' filter was built from.
         Dim nIniBl As Int32 = Windipoles.BLSelIndex
+        Dim sBefore As String = Windipoles.aStrCircuito()
         ' S < 2 covers low-pass, high-pass and notch; both branches end in AddChebyshev_2.
         If S < 2 Then
             If AddChebyshev_2() Then
@@ -83,6 +84,7 @@ Public Class dlg_design_Chebyshev_2
                 bRes = True
             End If
         End If
+        If Not bRes Then Windipoles.parseCircuitoDsp(sBefore)
         Windipoles.wd.DSP()
         Return bRes
     End Function
@@ -217,6 +219,7 @@ tbRipple_TextChanged_exit:
             If enUso Then GoTo rb_CheckedChanged_Exit
             enUso = True
             If Not bInit Then Exit Sub
+            bCheckOld = S
             Dim aCheckbox() As Boolean = {rbLP.Checked, rbHP.Checked, rbPB.Checked, rbSB.Checked}
             Dim index As Int32 = Array.IndexOf(aCheckbox, True)
             If index < 0 Then Throw New Exception("Couldn't find filter type")
@@ -245,6 +248,10 @@ tbRipple_TextChanged_exit:
                 lbldB1.Text = "dB"
                 lbldB2.Text = "dB"
                 tbF2.Text = cpytb(1)
+                If bCheckOld <> -100 AndAlso bCheckOld <> 1 AndAlso bCheckOld <> -1 Then
+                    tbdB1.Text = cpytb(2)
+                    tbdB2.Text = cpytb(3)
+                End If
                 tbdB1.ReadOnly = False
                 tbdB2.ReadOnly = False
                 tbdB1.Visible = True
@@ -411,8 +418,8 @@ rb_CheckedChanged_Exit:
         Static enUso As Boolean = False
         If enUso Then Exit Sub
         Dim sVerb As String
-        ' This local F hides the F array field. It is set only when tbdB1 had a unit letter and
-        ' the prefix parsed; otherwise it stays 0.
+        ' This local F hides the F array field. It holds the number in tbdB1, taken from the
+        ' prefix when a unit letter is present; text that does not parse leaves it 0.
         Dim F As Double
         Try
             enUso = True
@@ -423,6 +430,8 @@ rb_CheckedChanged_Exit:
                 sVerb = Mid(sVerb, 1, m.Index)
                 If Not System.Double.TryParse(sVerb, Globalization.NumberStyles.Float, us, F) Then GoTo tbdB1_LostFocus_Exit
                 tbdB1.Text = sVerb
+            Else
+                System.Double.TryParse(sVerb, Globalization.NumberStyles.Float, us, F)
             End If
 
             sVerb = tbdB2.Text
@@ -498,7 +507,7 @@ tbdB1_LostFocus_Exit:
                     Dim epsilonKF2 As String = (epsilon * epsilon).ToString(us)
                     Dim Cn As String = epsilonKF2 & "*(" & sCn(KF) & ")^2"
                     Dim dB As String = "10*log10(1+" & Cn & ")"
-                    dB = Replace(dB, "w", "(" & (F(2) / F(1)).ToString(us) & ")")
+                    dB = Replace(dB, "w", "(" & (Math.Max(F(1), F(2)) / Math.Min(F(1), F(2))).ToString(us) & ")")
                     ' formulas2 evaluates the text. With no variable left, the value is the
                     ' constant coefficient.
                     Dim F0 As New formulas2(0, dB, False)
@@ -568,14 +577,16 @@ tbdB1_LostFocus_Exit:
     Function AddChebyshev_2() As Boolean
         Dim nMax As Int32
         Dim F2_cut As Double = F(2)
-        ' F2_cut and F2_track are read before the refresh below calls getData, so they hold the
-        ' values from the previous getData run. F2_cut is replaced only when the high-pass or
+        ' F2_cut and F2_track are read again after the refresh below calls getData, so they hold
+        ' the current field values. F2_cut is replaced only when the high-pass or
         ' notch rule applies.
         Dim F2_track As Double = F2
         Try
             ' This recomputes N and Fcut from the current fields before anything is drawn. An
             ' exception here returns False and leaves the circuit untouched.
             tb_F_db_TextChanged(Nothing, Nothing)
+            F2_cut = F(2)
+            F2_track = F2
             If S = -1 OrElse S = -3 Then
                 If F(2) < F(1) Then
                     F2_cut = F(2) + (F(1) - F(2))
@@ -616,6 +627,9 @@ tbdB1_LostFocus_Exit:
                 If Fcent * F2_track = 0.0# OrElse Flow * Fhigh = 0.0# Then Return False
             End If
 
+            ' Orders outside 2 to 9 are refused for every filter type, before any element is
+            ' added.
+            If N > 9 OrElse N < 2 Then Return False
             Dim nCounter As Int32 = 0
             Dim PtOffset As Point = Windipoles.desplazarRLC_src(0, 0)
             Dim PtSrc As New Point(0, 0)
@@ -638,9 +652,6 @@ tbdB1_LostFocus_Exit:
             Dim KF As Int32
             Dim sLetter As String
             Dim sBandwidth As String
-            ' Orders outside 2 to 10 are refused for every filter type, before any element is
-            ' added.
-            If N > 10 OrElse N < 2 Then Return False
             Dim nSign As Int32
             nSign = IIf(A(2) > A(1), 1, 2)
             ' This looks for an attenuation of exactly 3.0 dB. nFator is reused here as an index.
@@ -653,7 +664,7 @@ tbdB1_LostFocus_Exit:
                     X = F(nFator)
                 ElseIf S = -3 Then
                     ' For notch, the cutoff is F(1) plus the bandwidth term.
-                    Fcut = F(1) + F2_track
+                    Fcut = F(1) + F2_track / (2 * System.Math.PI)
                     X = F(1)
                 Else
                     ' This scales the frequency by the order. With F = 10 MHz, A = 1 dB and N = 3:
@@ -1053,11 +1064,11 @@ tbdB1_LostFocus_Exit:
             ReDim FP(-1)
 
             nMax = 0
-            For es As Int32 = 0 To arrFPanels.Length - 1
+            For es As Int32 = 0 To Windipoles.vFr(Windipoles.curCirc).Length - 1
                 If Not Windipoles.vFr(Windipoles.curCirc)(es) Is Nothing Then
-                    If Array.IndexOf(Windipoles.vFr(Windipoles.curCirc)(es).id_RLC, -1L) = -1 Then
+                    If Array.IndexOf(Windipoles.vFr(Windipoles.curCirc)(es).id_RLC, -1L) = -1 AndAlso Array.IndexOf(FP, Windipoles.vFr(Windipoles.curCirc)(es)) = -1 Then
                         ReDim Preserve FP(nMax)
-                        FP(nMax) = arrFPanels(es)
+                        FP(nMax) = Windipoles.vFr(Windipoles.curCirc)(es)
                         nMax = nMax + 1
                     End If
                 End If
@@ -1107,8 +1118,8 @@ tbdB1_LostFocus_Exit:
             Windipoles.vLb(Windipoles.curCirc)(nFator) = lbh
 
         Catch ex As Exception
-            ' Elements added before an exception stay in the circuit, and DoApply saves no history
-            ' step when this returns False.
+            ' When this returns False, DoApply parses back the circuit it saved before the build,
+            ' which takes out elements added before the exception, and saves no history step.
             Dim sError As String = ex.ToString
             Return False
         End Try
@@ -1183,8 +1194,8 @@ tbdB1_LostFocus_Exit:
     Function get_Fc_BW() As Boolean
         Dim Fc As Double = F(1)
         Dim BW As Double = F(2)
-        Dim Flow As Double
-        Dim Fhigh As Double
+        Dim Flow As Double = A(1)
+        Dim Fhigh As Double = A(2)
         If Flow * Fhigh <> 0.0# Then
             Fc = (Fhigh + Flow) / 2.0#
             BW = Math.Abs(Fhigh - Flow)
