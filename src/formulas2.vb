@@ -152,7 +152,7 @@ Public Class formulas2
         End Select
 
 
-        If Me.vars Is Nothing Then
+        If vars Is Nothing Then
             vars = New String() {}
         End If
         AddVars(vars)
@@ -195,6 +195,7 @@ Public Class formulas2
     ''' </summary>
     Public Sub NuevoVerbose(nID As Integer, eq As String, vars() As String)
         Dim _ctsDefs(-1)() As String
+        Me.vars = vars
         NuevoVerbose(nID, eq, _ctsDefs)
     End Sub
     ''' <summary>
@@ -630,6 +631,7 @@ finCnf0:
             If ret.factor Is Nothing Then
                 Dim fac As New CFactor(nID, vars)
                 fac.coef = New complejos(0, 0)
+                ret.factor = New ArrayList(1)
                 ret.factor.Add(fac)
                 retEq = "0"
                 Exit Sub
@@ -717,7 +719,8 @@ finCnf0:
                     Case "e", "E"
                         hayE = True
                     Case "+", "-"
-                        ' After an "e" or "E", the next sign to its left is skipped once.
+                        ' A sign right after an "e" or "E" that follows a digit or "." belongs to an exponent and is skipped.
+                        hayE = j > 2 AndAlso (ar(0)(j - 2) = "e"c OrElse ar(0)(j - 2) = "E"c) AndAlso (Char.IsDigit(ar(0)(j - 3)) OrElse ar(0)(j - 3) = "."c)
                         If nCerrarPar = nPar AndAlso Not hayE Then
                             Num = Mid(ar(0), 1, j - 1)
                             Den = Mid(ar(0), j)
@@ -1051,7 +1054,7 @@ finCnf0:
                         End If
 
                         E1(0) = termePotencia(E1(0), E2(0))
-                        If hayCambioSigno = -1 Then
+                        If hayCambioSigno = -1 AndAlso E1(0) IsNot Nothing Then
                             E1(0).mustChSgn = -1
                         End If
 
@@ -1434,7 +1437,7 @@ error1:
                 ' A negative power shifts the existing slots up by dif and raises base, so index 0
                 ' holds the lowest power.
                 If ni + base < 0 Then
-                    Dim dif As Integer = -(ni - base)
+                    Dim dif As Integer = -(ni + base)
                     Dim auxCoef(VCoef.Length + dif - 1) As complejos
                     Array.Copy(VCoef, 0, auxCoef, dif, VCoef.Length)
 
@@ -1442,8 +1445,8 @@ error1:
 
                     base = -ni
                 Else
-                    If ni >= VCoef.Length Then
-                        ReDim Preserve VCoef(ni)
+                    If ni + base >= VCoef.Length Then
+                        ReDim Preserve VCoef(ni + base)
                     End If
                 End If
                 If f.coef Is Nothing Then
@@ -1506,16 +1509,16 @@ error1:
                     ni = f(0)
                 End If
                 If ni > sumaCoef Then ni = sumaCoef
-                If ni < baseD Then
-                    Dim dif As Integer = -(ni - baseD)
+                If ni + baseD < 0 Then
+                    Dim dif As Integer = -(ni + baseD)
                     Dim auxCoef(VCoefDen.Length + dif - 1) As complejos
                     Array.Copy(VCoefDen, 0, auxCoef, dif, VCoefDen.Length)
                     VCoefDen = auxCoef
 
                     baseD = -ni
                 Else
-                    If ni >= VCoefDen.Length Then
-                        ReDim Preserve VCoefDen(ni)
+                    If ni + baseD >= VCoefDen.Length Then
+                        ReDim Preserve VCoefDen(ni + baseD)
                     End If
                 End If
                 VCoefDen(ni + baseD) = New complejos(f.coef)
@@ -1741,6 +1744,7 @@ salir:
         Dim e4 As String
         While ini <> 0
             fin = InStr(ini, e3, "))")
+            If fin = 0 Then Exit While
             e4 = Mid(e3, ini + 2, fin - ini - 2)
             ' A pair whose contents include "(2)" is left unchanged.
             If InStr(e4, "(2)") = 0 Then
@@ -2417,6 +2421,7 @@ salir:
                     ' first character inside it.
                     Dim pAb As Integer = InStr(l + 2, aux, "(")
                     Dim Stmp As Integer
+                    nPar = 0
                     For i = pAb To aux.Length - 1
 
                         If aux(i) = "(" Then
@@ -2502,6 +2507,7 @@ salir:
             e = Replace(e, "Math.coh", "Math.cosh")
 
             e = Replace(e, "Math.l10", "Math.log10")
+            e = Replace(e, "Math.l2", "Math.log2")
             ' This collapses names that were already in script form in the input, such as
             ' "Math.sin".
             e = Replace(e, "Math.Math", "Math")
@@ -2687,7 +2693,7 @@ salir:
                         s3 = santes
                     Else
                         s3 = ""
-                        s3 = "pow" & "(" & santes & "," & nexp.ToString & ")"
+                        s3 = "pow" & "(" & santes & "," & av.ToString & ")"
                     End If
                     If nexp < 0 Then
                         s3 = sgn & "(1/(" & s3 & "))"
