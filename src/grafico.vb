@@ -84,6 +84,7 @@ Public Class grafico
             gr.Clear(Color.White)
 
             inicio(gr)
+            gr.Dispose()
             Return bmp
         Catch ex As Exception
             ex.ToString()
@@ -307,7 +308,7 @@ Public Class grafico
                 ' across lines.
                 xCalib = xDiv * cuantas + xLeft
                 pa = xVal
-            Loop While (Math.Round(xCalib) <= xRight)
+            Loop While (Math.Round(xCalib) <= xRight) AndAlso cuantas < 2000
 
             Dim charW As Integer = 85 / 1.0
             gr.DrawString("Freq.", fnt, Brushes.Black, xRight + 5, yTop - charW)
@@ -317,6 +318,7 @@ Public Class grafico
             gr.DrawString("|G|", fnt, Brushes.Black, xLeft + x0 + 15, yBottom + 10)
             gr.DrawLine(Pens.Red, CSng(xLeft + x0 + 60), CSng(yBottom + 5), CSng(xLeft + x0 + 60 + 45), CSng(yBottom + 5))
             gr.DrawString("Ret. loss", fnt, Brushes.Black, xLeft + x0 + 60 + 10, yBottom + 10)
+            p6.Dispose()
 
             Return True
 
@@ -437,6 +439,7 @@ Public Class grafico
             Loop While (Math.Round(xCalib) <= xRight) AndAlso bucle < 2000
 
             x0 = 85
+            p6.Dispose()
 
             Return True
 
@@ -580,12 +583,12 @@ Public Class grafico
                 Windipoles.Gmn = New PointF(0.0, 100.0)
                 Windipoles.Gmx = New PointF(0.0, -200.0)
                 Windipoles.RLmn = New PointF(0.0, 100.0)
-                Windipoles.RLmx = New PointF(0.0, 0.0)
+                Windipoles.RLmx = New PointF(0.0, Single.MinValue)
                 Windipoles.Phmn = New PointF(0.0, 360.0)
                 Windipoles.Phmx = New PointF(0.0, -200.0)
                 Windipoles.ZinMn = New PointF(0.0, 1000000.0)
                 Windipoles.ZinMx = New PointF(0.0, 0.0)
-                Windipoles.ZoutMn = New PointF(1000000.0, 0.0)
+                Windipoles.ZoutMn = New PointF(0.0, 1000000.0)
                 Windipoles.ZoutMx = New PointF(0.0, 0.0)
 
                 i = xLeft
