@@ -116,12 +116,15 @@ Public Class mcd
             If Abs(r) > 10000000000 OrElse Abs(r) < 0.0000000001 Then
                 FAC = False
                 Exit For
+            ElseIf Round(r) = r Then
             ElseIf Round(r * 1000) = r * 1000 Then
+                FAC = False
+                Exit For
             Else
                 Return 0
             End If
         Next
-        ' Every ratio to pr(0) had at most three decimals, so pr(0) is returned as the divisor.
+        ' Every ratio to pr(0) was a whole number, so pr(0) is returned as the divisor.
         If FAC Then
             Return mcdBajo
         End If
@@ -198,7 +201,7 @@ Public Class mcd
             ' The loop leaves j at the first decimal count where rounding changes the value, so
             ' the value needs j+1 decimals. For 0.25, j = 1 and mult = 100. An integer runs the
             ' loop to j = -1 and leaves mult at 1.
-            If 10 ^ j > mult Then mult = 10 ^ (j + 1)
+            If 10 ^ (j + 1) > mult Then mult = 10 ^ (j + 1)
 
         Next
 
@@ -225,7 +228,7 @@ Public Class mcd
                 If Round(val, j) <> val Then Exit For
             Next
 
-            If 10 ^ j > mult Then mult = 10 ^ (j + 1)
+            If 10 ^ (j + 1) > mult Then mult = 10 ^ (j + 1)
 
         Next
 
