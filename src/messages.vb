@@ -279,6 +279,8 @@ Public Class messages
                         r = "Fermer."
                     Case E.max_N_points
                         r = "Max. {0} points."
+                    Case E.function_definition
+                        r = "Erreur, nombre d'arguments différent."
                     Case Else
                         r = "Erreur."
                 End Select
@@ -355,7 +357,7 @@ Public Class messages
                     Case E.deep_error
                         r = "Error. x (o un número o expresión) deben preceder a '<b>^</b>' y necesita un exponente entero. Ejemplo: (x+1)^2"
                     Case E.polyold_approx
-                        r = "Approximation a la Calculatrice polynôme"
+                        r = "Aproximación polinómica en la Calculadora Polinómica."
                     Case E.interval
                         r = "Intervalo [{0},{1}]. ({2} puntos)"
                     Case E.try_another_interval
@@ -662,6 +664,10 @@ Public Class messages
                         r = "Fout. Verschillende argumenten."
                     Case E.no_valid
                         r = "Niet geldig: {0}"
+                    Case E.value_out_of_range
+                        r = "Waarde buiten bereik."
+                    Case E.deep_error
+                        r = "Fout. x (of een getal, of een uitdrukking) moet aan '<b>^</b>' voorafgaan en heeft een gehele exponent nodig. Voorbeeld: (x+1)^2"
                     Case E.polyold_approx
                         r = "PolyOlde benadering  in Polynomische rekenmachine"
                     Case E.interval
@@ -765,6 +771,8 @@ Public Class messages
                         r = "Nicht valid: {0}"
                     Case E.value_out_of_range
                         r = "Aus Bereichwertfehler."
+                    Case E.deep_error
+                        r = "Fehler. x (oder eine Zahl, oder ein Ausdruck) muss '<b>^</b>' vorangehen und braucht einen ganzzahligen Exponenten. Beispiel: (x+1)^2"
                     Case E.polyold_approx
                         r = "Polynomische Annäherung im Polynomischer Taschenrechner"
                     Case E.interval
