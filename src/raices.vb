@@ -169,14 +169,14 @@ outRoots:
             nroot += 1
 
             'calcular max y min
-            Dim tmp4 As Double = Re + Im
+            Dim tmp4 As Double = Re + Math.Sqrt(tmp) / div
             Dim tmp3 As Double = Re - Math.Sqrt(tmp) / div
             If Math.Max(tmp4, tmp3) > max Then max = Math.Max(tmp4, tmp3)
             If Math.Min(tmp4, tmp3) < min Then min = Math.Min(tmp4, tmp3)
-            Dim f1 As Double = b(2) * tmp4 * tmp4 + b(1) * tmp4 + b(2)
-            Dim f2 As Double = b(2) * tmp3 * tmp3 + b(1) * tmp3 + b(2)
-            If Math.Max(f1, f2) > max Then fmax = Math.Max(f1, f2)
-            If Math.Min(f1, f2) < min Then fmin = Math.Min(f1, f2)
+            Dim f1 As Double = b(2) * tmp4 * tmp4 + b(1) * tmp4 + b(0)
+            Dim f2 As Double = b(2) * tmp3 * tmp3 + b(1) * tmp3 + b(0)
+            If Math.Max(f1, f2) > fmax Then fmax = Math.Max(f1, f2)
+            If Math.Min(f1, f2) < fmin Then fmin = Math.Min(f1, f2)
 
             'rebajar grado:
             b(1) = -b(2) * (r1 + r2) : b(0) = b(2) * r1 * r2
@@ -200,7 +200,7 @@ outRoots:
 
             'rebajar grado:
             b(1) = -b(2) * 2 * Re
-            b(0) = b(2) * Re * Re + tmp2 * tmp2  'vieta, teorema'
+            b(0) = b(2) * (Re * Re + tmp2 * tmp2)  'vieta, teorema'
 
             Return wrk
         End If
@@ -236,7 +236,10 @@ reckeck:
             End If
             While sr(candaxes(ckc) - 1) <> "0"
                 candaxes(ckc) += 1
-                If candaxes(ckc) > Len(sr) Then Return False
+                If candaxes(ckc) > Len(sr) Then
+                    If ckc = 0 Then Return False
+                    pos(ckc) = 0 : ckc -= 1 : pos(ckc) = candaxes(ckc) + 1 : GoTo reckeck
+                End If
             End While
 
         Next
@@ -266,7 +269,7 @@ reckeck:
             r = r1 * coef(ipol)
             If ipol <> 0 Then coef(ipol - 1) = polin(ipol) + r
         Next
-        coef(0) += r
+        coef(0) = polin(0) + r1 * coef(0)
 
         Ruffini = coef(0)
 
@@ -384,7 +387,7 @@ reckeck:
         End If
 
         ' calcular maximo y minimo'
-        If rmin = rmax Then
+        If rmin > rmax Then
             rmax = 4
             rmin = -4
         End If
