@@ -40,6 +40,7 @@ Public Class raicesdeFormulas2
 
         End Try
 
+        If f0 Is Nothing OrElse f1 Is Nothing Then Return Nothing
         'sin cambio de signo en el intervalo: no hay raíz
         If Sign(Round(f0.C(0), 10)) = Sign(Round(f1.C(0), 10)) Then Return Nothing
 
