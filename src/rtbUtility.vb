@@ -34,7 +34,7 @@ Public Class rtbUtility
                 i += 1
                 If i >= vRtf.Length Then Exit Do
                 If Regex.IsMatch(vRtf(i), "^f([0-9])+") Then
-                    noFnt = Int32.Parse(Mid(vRtf(i), 2))
+                    noFnt = Int32.Parse(Regex.Match(vRtf(i), "^f([0-9]+)").Groups(1).Value)
                     ReDim Preserve vFntAtVar(rtfVarLine)
                     vFntAtVar(rtfVarLine) = noFnt
                 End If
