@@ -60,15 +60,15 @@ Public Class C_PanelB : Inherits Panel
 				.Location = New Point(0,0)
 			End With
 			pnlMrkB(curCirc) = pnlMrk
+            AddHandler pnlMrk.MouseDown, AddressOf pnlMrk_MouseDown
+            AddHandler pnlMrk.MouseMove, AddressOf pnlMrk_MouseMove
+            AddHandler pnlMrk.MouseUp, AddressOf pnlMrk_MouseUp
+            AddHandler pnlMrk.DoubleClick, AddressOf pnlMrk_MouseDoubleClick
 		Else
             pnlMrk = pnlMrkB(curCirc)
             pnlMrk.BorderStyle = BorderStyle.FixedSingle
 		End If
         pnlMrk.BackColor = Color.Transparent
-        AddHandler pnlMrk.MouseDown, AddressOf pnlMrk_MouseDown
-        AddHandler pnlMrk.MouseMove, AddressOf pnlMrk_MouseMove
-        AddHandler pnlMrk.MouseUp, AddressOf pnlMrk_MouseUp
-        AddHandler pnlMrk.DoubleClick, AddressOf pnlMrk_MouseDoubleClick
     End Sub
 	
 	Public Function aStrPnlMrk(ByVal curCirc As Integer) As String
@@ -113,6 +113,7 @@ Public Class C_PanelB : Inherits Panel
 
     Public Sub pinta(ByVal sender As Object, ByVal e As PaintEventArgs) _
    Handles Me.Paint
+        Dim crc As Integer = curCirc
         Try
             ' Set by a legend drag. That pass only repaints the legend and skips the curves.
             If bredrawPnlMrk Then
@@ -124,7 +125,7 @@ Public Class C_PanelB : Inherits Panel
             ' the same error does not repeat on every paint.
             If bAnalyseError(curCirc) Then Return
             If BackgroundImage Is Nothing Then setBackground()
-            Dim crc, i, t As Integer
+            Dim i, t As Integer
             crc = curCirc
             txtMrk = ""
             For t = 0 To oA.Length - 1
@@ -158,7 +159,8 @@ Public Class C_PanelB : Inherits Panel
                 If bDspZin Then e.Graphics.DrawLines(p, oA(i).selRet.ptsZsrc)
                 If bDspZout Then e.Graphics.DrawLines(g, oA(i).selRet.ptsZload)
                 e.Graphics.Restore(gs)
-                If Not bDspMrkB Then Exit For
+                If t <> crc AndAlso t < overlappingclrs.Length Then p.Dispose() : g.Dispose()
+                If Not bDspMrkB Then Continue For
                 ' Legend text and height are rebuilt from scratch. Each entry adds 15 px to a 5 px
                 ' start, so 3 entries give 50 px.
                 pnlMrk.Height = 1
@@ -242,6 +244,7 @@ Public Class C_PanelB : Inherits Panel
             curCirc = crc
             pnlMrk_Paint(sender, e)
         Catch ex As Exception
+            curCirc = crc
             bAnalyseError(curCirc) = True
             BackgroundImage = Nothing
             Dim msg As String = ex.ToString
@@ -449,6 +452,7 @@ Public Class C_PanelB : Inherits Panel
                 e.Graphics.DrawString(t(0), fntMrk, Brushes.Black, rct.Left + 5, 5 + rct.Top + i * 15)
                 e.Graphics.DrawString(t(1), fntMrk, Brushes.Red, rct.Left + 5 + 35, 5 + rct.Top + i * 15)
                 e.Graphics.DrawString(t(2), fntMrk, mrkbar, rct.Left + 5 + 120, 5 + rct.Top + i * 15)
+                mrkbar.Dispose()
                 dib = True
             End If
         Next
