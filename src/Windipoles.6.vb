@@ -313,7 +313,7 @@ Partial Public Class Windipoles
         Else
             Try
 
-                Dim s As String = aStrCircuito()
+                Dim s As String = C_Panel.aStrCircuitRLC(vRLC(curCirc), vExtras(curCirc), vFr(curCirc), vLb(curCirc))
                 Dim sNomFichero As String = fileName(curCirc)
 
                 ' FileMode.Create overwrites an existing file completely.
