@@ -61,7 +61,7 @@ Public Class ASTold
         sPatternSpace = "(?<space>[\u0020\t\v\f]+)"
         sPatternRet = "(?<CR>(\r?\n)+)"
         sPatternChars2Substitute = "(?<chars2Subst>" +
-                                   Join(v2Substitute, "|") +
+                                   Join(Array.ConvertAll(Of String, String)(v2Substitute, Function(s As String) Regex.Escape(s)), "|") +
                                    ")"
         sPatternFn = "((?i)(?<fn>" + sFnList + "))"
         sPatternConst = "((?i)(?<cte>" + sConst + "))"
@@ -69,7 +69,8 @@ Public Class ASTold
         ' other alternative accepts yields a zero-length match.
         sPatternNumber = "(?<num>(\d+)?([.]\d+)?([eE](\s+)?[-+]?\d+)?)"
         sPatternVar = "(?<var>[a-zA-Z_]+(\w+)?)"
-        sPaternImg = "(?<img>" + sI + ")"
+        sI = sImag
+        sPaternImg = "(?<img>(?!(?i:" + sFnList + "))" + sI + ")"
 
         ' Alternation tries these left to right at each position. Operators, "i", functions and
         ' constants therefore win over the general variable pattern, so "sin" becomes a function,
@@ -163,7 +164,7 @@ Public Class ASTold
         End Try
     End Function
     Public Shared Function isFunction(ByVal c As Integer) As Boolean
-        Return Math.Floor(c / clasifStep) = 1000
+        Return Math.Floor(c / clasifStep) = outType.fn / clasifStep
     End Function
     Public Shared Function isVariable(ByVal c As String) As Boolean
         Return Regex.Match(c, sPatternVar).Success
@@ -293,7 +294,7 @@ Public Class ASTold
                                     ' 90000 and up are "(" and stop the popping.
                                     If (j > 1) AndAlso (stack(sp - 1) < 90000) AndAlso isOperator(stk) AndAlso
                                         ((op_left_assoc(j) AndAlso (op_preced(j) <= op_preced(stk))) OrElse
-                                         ((Not op_left_assoc(j)) AndAlso (op_preced(j) <= op_preced(stk))) OrElse
+                                         ((Not op_left_assoc(j)) AndAlso (op_preced(j) < op_preced(stk))) OrElse
                                          (isOperator(j) AndAlso (isFunction(stk) OrElse isCustomFunc(stk)))) Then
                                         ast.vOutput(idx) = stack(sp - 1)
                                         idx = idx + 1
@@ -323,7 +324,7 @@ Public Class ASTold
                             util = outType.opertor
                         Case vTipo.num
                             ' Also inserts "*" after "i", so "i2" is read as i*2.
-                            If ((ppr = vTipo.Opertor) AndAlso (lastOp = 10)) OrElse
+                            If (lastOp = 10 AndAlso ppr <> vTipo.space AndAlso ppr <> vTipo.Cr) OrElse
                                                    (ppr = vTipo.img) Then
                                 Dim insMc As MatchCollection = Regex.Matches("*", pattern)
                                 ast.mc(ast.imc + 1) = insMc(0)
@@ -823,8 +824,10 @@ lNxt:
                             iCjoB = vStack(idx - 2)
 
                             ' -1 marks a variable operand. The operator is left in the output
-                            ' unchanged and nothing is popped.
+                            ' unchanged and its two operands give way to one -1 entry.
                             If (iCjoB = -1) OrElse (iCjoA = -1) Then
+                                idx -= 1
+                                vStack(idx - 1) = -1
                                 Continue For
                             Else
                                 a = vcjoTmp(iCjoB)
