@@ -112,7 +112,8 @@ Public Class EditingTests
     End Sub
 
     ' Job 8: arrow keys move the selection 10 px; a drag moves a part and snaps it; a dragged node
-    ' takes the oblique wire's end; Shift right / Shift left move everything from the part on.
+    ' takes the oblique wire's end; Shift right / Shift left move everything from the part on; a
+    ' drag in 2 px steps moves the part as far as the mouse.
     <Fact>
     Sub Move_parts_and_nodes()
         Dim f = Fresh0()
@@ -134,6 +135,11 @@ Public Class EditingTests
         Assert.Equal({429, x + 60}, {Start(l).X, ld.location.X})
         MainForm.Handler("ShiftleftToolStripMenuItem_Click")
         Assert.Equal({369, x}, {Start(l).X, ld.location.X})
+        Click(700, 200)
+        M("me_MouseMove", 399, 169, MouseButtons.None) : M("me_MouseDown", 399, 169)
+        For i = 1 To 10 : M("me_MouseMove", 399 + 2 * i, 169) : Next
+        M("me_MouseUp", 419, 169)
+        Assert.Equal(New Point(389, 169), Start(l))
     End Sub
 
     ' Job 9: Delete removes the selection, Backspace too; the source and load stay.

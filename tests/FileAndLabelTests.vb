@@ -166,6 +166,18 @@ Public Class FileAndLabelTests
         Assert.Equal({"Start", "Add label"}, f.ToolStripLB1.Items.Cast(Of String))
     End Sub
 
+    ' Closing a tab with two after it leaves the tab that takes its place selected and current.
+    <Fact>
+    Sub Closing_a_tab_keeps_the_selected_tabs_circuit_current()
+        Dim f = NewTab(), n = f.TabControl1.TabCount
+        NewTab() : NewTab()
+        f.TabControl1.SelectedIndex = n - 1
+        Handler("TabContext_MouseClick", f.CloseToolStripMenuItem)
+        Assert.Equal({n - 1, n - 1}, {f.TabControl1.SelectedIndex, curCirc})
+        Handler("TabContext_MouseClick", f.CloseToolStripMenuItem)
+        Handler("TabContext_MouseClick", f.CloseToolStripMenuItem)
+    End Sub
+
     ' Yes to saving a changed tab that was never saved asks for a file name before the tab goes.
     <Fact>
     Sub Closing_a_changed_new_tab_with_Yes_saves_it_under_a_name_asked_for()

@@ -113,8 +113,9 @@ Public Class GraphJobTests
     End Sub
 
     ' Job 22: the example circuit (series 100 ohm) and View ▸ Redraw: gain and return loss -6.02 dB
-    ' in both gain modes, also in the |G|max / |G|min read-out; Zin = Zout = 150 ohm. A wider
-    ' window redraws the gain graph at its new size.
+    ' in both gain modes, also in the |G|max / |G|min read-out and the return loss maximum;
+    ' Zin = Zout = 150 ohm, its minimum found in the sweep. A wider window redraws the gain graph
+    ' at its new size.
     <Fact>
     Sub Analyse_and_plot()
         Dim f = Series(enum_RLC.R, 100)
@@ -123,6 +124,7 @@ Public Class GraphJobTests
             f.ToolStripMenuItem2.PerformClick() : Plot()
             Assert.Equal({-6.0206, -6.0206, -6.0206}, {oA(0).mrkG.dbG, oA(0).mrk.dbG, RLmn.Y}.Select(Function(x) Math.Round(x, 4)))
             Assert.Equal(150, A.Zin(), 1) : Assert.Equal(150, A.Zout(), 1)
+            Assert.Equal(-6.0206, RLmx.Y, 3) : Assert.InRange(ZoutMn.X, 0, ptFr.Length - 1)
         Next
         f.Width += 40
         For i = 1 To 10 : Application.DoEvents() : Threading.Thread.Sleep(20) : Next
@@ -210,7 +212,8 @@ Public Class GraphJobTests
     End Sub
     ' Job 25: a double-click on the gain graph opens the markers dialog; a gain marker at 8 MHz
     ' (Add marker, Gain, Freq., Display, Frequency "8M") gives the tooltip over it frequency and
-    ' gain (1 uH in series, to a pixel); dragging it 10 pixels right moves it 10 samples on.
+    ' gain (1 uH in series, to a pixel); dragging it 10 pixels right moves it 10 samples on, and
+    ' OK in the dialog keeps that frequency to the hertz.
     <Fact>
     Sub Markers()
         Dim f = Series(enum_RLC.L, 1000)
@@ -223,6 +226,8 @@ Public Class GraphJobTests
         Dim i = mk.iFr
         MouseA("C_PanelA_MouseDown", p) : MouseA("C_PanelA_MouseMove", p + New Size(10, 0)) : MouseA("C_PanelA_MouseUp", p)
         Assert.Equal(ptFr(i + 10), mk.FrFrom)
+        MainForm.Modal(Sub() MouseA("C_PanelA_MouseDoubleClick", Point.Empty), Sub(d) T.Click(d, "OK_Button"))
+        Assert.Equal(ptFr(i + 10), vMrk2(0)(0).FrFrom)
     End Sub
 
     ' A Zin marker on tab 0 does not blank the graphs of a new tab without markers.
@@ -239,16 +244,21 @@ Public Class GraphJobTests
     End Sub
 
     ' Job 28: in a new tab (open circuit), Overlap ▸ <tab 0> also analyses tab 0 (series 100 ohm,
-    ' -6.02 dB); Overlap colors applies a picked colour at once and Cancel puts the old one back.
+    ' -6.02 dB), and with the gain markers hidden the new tab's own curve too; Overlap colors
+    ' applies a picked colour at once and Cancel puts the old one back.
     <Fact>
     Sub Overlap_circuits_and_colours()
         Dim f = Series(enum_RLC.R, 100), n = f.TabControl1.TabCount
         f.NewToolStripMenuItem.PerformClick() : Plot()
         Dim items = f.OverlapMenuItem.DropDownItems
+        bdspMrk = False
         items.OfType(Of ToolStripMenuItem).Single(Function(m) CStr(m.Tag) Like "*|0").PerformClick()
         Plot()
+        For i = 1 To 10 : Application.DoEvents() : Threading.Thread.Sleep(20) : Next
+        bdspMrk = True
         Assert.Equal({n, 1}, {curCirc, iOverlap(n)(0)})
         Assert.NotNull(oA(0).selRet.ptsGanancia)
+        Assert.NotNull(oA(n).selRet.ptsGanancia)
         Dim old = overlappingclrs(0)
         MainForm.Modal(Sub() items(0).PerformClick(),
                        Sub(d)
