@@ -57,7 +57,7 @@ Public Class EditingTests
         Return Gmn.Y
     End Function
 
-    ' Job 6: the R lands on the source's node, the wire joins it to the load: -3.52 dB; the canvas
+    ' The R lands on the source's node, the wire joins it to the load: -3.52 dB; the canvas
     ' menu's Add C puts a C at the right-click point.
     <Fact>
     Sub Place_parts_on_the_grid_joined()
@@ -76,7 +76,7 @@ Public Class EditingTests
         Assert.Equal(New Point(299, 149), Start(vRLC(0).Last))
     End Sub
 
-    ' Job 7: a plain click selects only while pressed; Ctrl adds, Shift toggles, the rubber band
+    ' A plain click selects only while pressed; Ctrl adds, Shift toggles, the rubber band
     ' selects what it covers; Edit > Select all / Deselect all and Ctrl+E.
     <Fact>
     Sub Select_and_deselect()
@@ -111,7 +111,7 @@ Public Class EditingTests
         Assert.Equal({c}, Sel())
     End Sub
 
-    ' Job 8: arrow keys move the selection 10 px; a drag moves a part and snaps it; a dragged node
+    ' Arrow keys move the selection 10 px; a drag moves a part and snaps it; a dragged node
     ' takes the oblique wire's end; Shift right / Shift left move everything from the part on; a
     ' drag in 2 px steps moves the part as far as the mouse.
     <Fact>
@@ -142,7 +142,7 @@ Public Class EditingTests
         Assert.Equal(New Point(389, 169), Start(l))
     End Sub
 
-    ' Job 9: Delete removes the selection, Backspace too; the source and load stay.
+    ' Delete removes the selection, Backspace too; the source and load stay.
     <Fact>
     Sub Delete_keeps_source_and_load()
         Dim f = Fresh0()
@@ -157,7 +157,7 @@ Public Class EditingTests
         Assert.All(vRLC(0), Sub(p) Assert.NotEqual(enum_groupRLC.common, p.group))
     End Sub
 
-    ' Job 10: Space turns the selected part, keeping its start point and value.
+    ' Space turns the selected part, keeping its start point and value.
     <Fact>
     Sub Space_rotates_the_selected_part()
         Dim f = Fresh0()
@@ -170,7 +170,7 @@ Public Class EditingTests
         Assert.DoesNotContain(r, vRLC(0))
     End Sub
 
-    ' Job 11: right-click a part, Convert to > Capacitance / Wire; the load's R cannot be converted.
+    ' Right-click a part, Convert to > Capacitance / Wire; the load's R cannot be converted.
     <Fact>
     Sub Convert_a_part()
         Dim f = Fresh0()
@@ -187,7 +187,7 @@ Public Class EditingTests
         Assert.False(f.RLC_contextmenu.Items(0).Enabled)
     End Sub
 
-    ' Job 12: a typed value (what the double-click's InputBox returns) changes the curves; the ±
+    ' A typed value (what the double-click's InputBox returns) changes the curves; the ±
     ' buttons under the part step it down (left half) and up; Data > Q sets every inductor's Q.
     <Fact>
     Sub Edit_value_and_Q()
@@ -217,7 +217,7 @@ Public Class EditingTests
         Assert.Equal({1000000000.0, 2000000000.0, 200.0}, {c.value, l.value, l.Q})
     End Sub
 
-    ' Job 13: Ctrl+C, then Ctrl+V 100 px right and 50 px down of the copy point: one new copy of
+    ' Ctrl+C, then Ctrl+V 100 px right and 50 px down of the copy point: one new copy of
     ' each selected part there, selected; the source and load are not copied.
     <Fact>
     Sub Copy_and_paste_at_the_mouse()

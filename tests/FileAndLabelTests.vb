@@ -1,8 +1,9 @@
 Imports System.Reflection
 Imports WinDipoles.Windipoles
 
-' Jobs 1-5 (start, new tab, open, save, close tabs), 15-17 (text and resonance labels, LC sections),
-' 21, 26, 27, 40, 42 and 43 through the form's own handlers, each on a tab of its own (File > New).
+' Start, new tab, open, save, close tabs, text and resonance labels, LC sections, change source and
+' load, node numbers, lock, log file, About and scrolling through the form's own handlers, each on a
+' tab of its own (File > New).
 ' A modal dialog that a handler opens is answered from a timer tick, which runs inside the
 ' dialog's message loop on the test's thread, through the dialog's own controls.
 Public Class FileAndLabelTests

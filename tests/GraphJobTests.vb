@@ -3,7 +3,8 @@ Imports WinDipoles.Windipoles
 Imports T = FilterTests
 Imports A = AnalysisTests
 
-' Jobs 18-20, 22-25, 28, 29 and 37 on the started form, through its menu items and handlers;
+' Blocks, transformer, coupler, plots, view options, range, markers, overlap, matching and image
+' export on the started form, through its menu items and handlers;
 ' modal dialogs are answered from MainForm.Modal. Circuits hang between the source port (99,49)
 ' and a wire (159,49)-(559,49) to the load; blocks at (99,49) have their lower ends grounded.
 Public Class GraphJobTests
@@ -42,7 +43,7 @@ Public Class GraphJobTests
         GetType(C_PanelA).GetMethod(ev, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(panelA, {panelA, New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0)})
     End Sub
 
-    ' Job 18: Add S2P loads a matched 6 dB attenuator. With its second port still open the curves
+    ' Add S2P loads a matched 6 dB attenuator. With its second port still open the curves
     ' stay those of the open circuit; the graph takes the file's range and a label its name.
     ' Wired: gain -6.02 dB, Zin = 50 ohm.
     <Fact>
@@ -74,7 +75,7 @@ Public Class GraphJobTests
         Assert.Equal({0.5, 0.3}, {b.S(0)(n).Re, b.S(4)(n).Re})
     End Sub
 
-    ' Job 19: Add Transformer asks N1:N2; 1:2 shows the 50 ohm load as 12.5 ohm and the source as
+    ' Add Transformer asks N1:N2; 1:2 shows the 50 ohm load as 12.5 ohm and the source as
     ' 200 ohm, gain 20·log10(0.8). A double-click asks again: "2 1" reads 2:1.
     <Fact>
     Sub Ideal_transformer()
@@ -90,7 +91,7 @@ Public Class GraphJobTests
         Assert.Equal(12.5, A.Zout(), 1)
     End Sub
 
-    ' Job 20: a new coupler has k = 1. Its dialog sets La (Calc. Fres. reads the L box) and k, and
+    ' A new coupler has k = 1. Its dialog sets La (Calc. Fres. reads the L box) and k, and
     ' the gain at 10 MHz is that of the coils' T equivalent (Lb from XLb = 50 ohm at 10 MHz). The
     ' upper half of ± adds 0.01; Cancel puts k back, and with no edit keeps everything.
     <Fact>
@@ -112,7 +113,7 @@ Public Class GraphJobTests
         Assert.Equal(0.51, vRLC(0).Single(Function(c) c.tipo = enum_RLC.link).value, 6)
     End Sub
 
-    ' Job 22: the example circuit (series 100 ohm) and View ▸ Redraw: gain and return loss -6.02 dB
+    ' The example circuit (series 100 ohm) and View ▸ Redraw: gain and return loss -6.02 dB
     ' in both gain modes, also in the |G|max / |G|min read-out and the return loss maximum;
     ' Zin = Zout = 150 ohm, its minimum found in the sweep. A wider window redraws the gain graph
     ' at its new size.
@@ -151,7 +152,7 @@ Public Class GraphJobTests
         Assert.Equal({150, -6.0206}, {Math.Round(A.Zout(), 3), Math.Round(RLmn.Y, 4)})
     End Sub
 
-    ' Job 23: with a 200 ohm load the voltage gain is 2·200/350 (above 0 dB, |G|min too) and the
+    ' With a 200 ohm load the voltage gain is 2·200/350 (above 0 dB, |G|min too) and the
     ' power gain 4·50·(200/350)²/200. Phase draws at mid-height for 0°, Logarithmic turns both
     ' graphs, tiling splits the area in half either way, and without Zin and Zout graphs the lower
     ' pane goes.
@@ -177,7 +178,7 @@ Public Class GraphJobTests
         Assert.False(s.Panel2Collapsed)
     End Sub
 
-    ' Job 24: Start/Stop Fr., Maximum Zin/out and Max dB (Enter) set the axes, Max dB keeping the
+    ' Start/Stop Fr., Maximum Zin/out and Max dB (Enter) set the axes, Max dB keeping the
     ' bottom; the wheel over the middle of the gain graph narrows the span to 95 % (one of two
     ' events acts) and Redraw puts the range back, every time.
     <Fact>
@@ -210,7 +211,7 @@ Public Class GraphJobTests
                            T.Click(d, "OK_Button")
                        End Sub)
     End Sub
-    ' Job 25: a double-click on the gain graph opens the markers dialog; a gain marker at 8 MHz
+    ' A double-click on the gain graph opens the markers dialog; a gain marker at 8 MHz
     ' (Add marker, Gain, Freq., Display, Frequency "8M") gives the tooltip over it frequency and
     ' gain (1 uH in series, to a pixel); dragging it 10 pixels right moves it 10 samples on, and
     ' OK in the dialog keeps that frequency to the hertz.
@@ -243,7 +244,7 @@ Public Class GraphJobTests
         MainForm.Modal(Sub() MainForm.Handler("TabContext_MouseClick", f.CloseToolStripMenuItem), Sub(d) d.DialogResult = DialogResult.No)
     End Sub
 
-    ' Job 28: in a new tab (open circuit), Overlap ▸ <tab 0> also analyses tab 0 (series 100 ohm,
+    ' In a new tab (open circuit), Overlap ▸ <tab 0> also analyses tab 0 (series 100 ohm,
     ' -6.02 dB), and with the gain markers hidden the new tab's own curve too; Overlap colors
     ' applies a picked colour at once and Cancel puts the old one back.
     <Fact>
@@ -272,7 +273,7 @@ Public Class GraphJobTests
         Assert.Equal(n, f.TabControl1.TabCount)
     End Sub
 
-    ' Job 29: 50 ohm source, 200 ohm load: Calculate gives the low-pass L-section at 20 MHz (series
+    ' 50 ohm source, 200 ohm load: Calculate gives the low-pass L-section at 20 MHz (series
     ' L = √3·50/ω, shunt C = √3/(200·ω)); Apply inserts it (0 dB at 20 MHz), Cancel takes it out,
     ' Apply and Ok keep it.
     <Fact>
@@ -294,7 +295,7 @@ Public Class GraphJobTests
         Assert.Equal("R50 R200 L C", T.Parts(False))
     End Sub
 
-    ' Job 37: File ▸ Save Image ▸ Network's / Gain's / Zout/in image write PNG files the size of
+    ' File ▸ Save Image ▸ Network's / Gain's / Zout/in image write PNG files the size of
     ' the canvas and of the two graphs (each dialog opens in the circuit file's empty folder).
     <Fact>
     Sub Export_images()
