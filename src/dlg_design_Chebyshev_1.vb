@@ -70,6 +70,7 @@ Namespace WinDipoles
             End If
             Dim BLFinal As Integer = Windipoles.BLSelIndex
             Dim sCircuito As String
+            Dim sBefore As String = Windipoles.aStrCircuito
             ' S<2 covers low pass, high pass and notch; band pass takes the other branch, which
             ' ends in the same AddChebyshev_1.
             If S < 2 Then
@@ -91,6 +92,7 @@ Namespace WinDipoles
                     bRes = True
                 End If
             End If
+            If Not bRes Then Windipoles.parseCircuitoDsp(sBefore)
             ' The view is redrawn even when nothing was added.
             Windipoles.wd.DSP()
             Return bRes
@@ -239,6 +241,7 @@ Namespace WinDipoles
                 If Not bInit Then
                     Exit Sub
                 End If
+                FtLast = S
                 Dim bv() As Boolean = New Boolean() {rbLP.Checked, rbHP.Checked, rbPB.Checked, rbSB.Checked}
                 Dim I As Integer = Array.IndexOf(bv, True)
                 If I < 0 Then Throw New Exception("Couldn't find filter type")
@@ -268,6 +271,10 @@ Namespace WinDipoles
                     lbldB1.Text = "dB"
                     lbldB2.Text = "dB"
                     tbF2.Text = cpytb(1) 'restaura texto original
+                    If FtLast <> -100 AndAlso FtLast <> 1 AndAlso FtLast <> -1 Then
+                        tbdB1.Text = cpytb(2)
+                        tbdB2.Text = cpytb(3)
+                    End If
                     tbdB1.ReadOnly = False
                     tbdB2.ReadOnly = False
                     tbdB1.Visible = True
@@ -620,6 +627,9 @@ Namespace WinDipoles
                 End If
 
 
+                If N > 9 OrElse N < 2 Then
+                    Return False
+                End If
                 Dim I As Integer = 0
 
                 Dim posx As System.Drawing.Point = Windipoles.desplazarRLC_src(0, 0)
@@ -632,12 +642,9 @@ Namespace WinDipoles
 
 
                 Dim tI As Integer = Windipoles.vFr(Windipoles.curCirc).Length
-                ReDim Preserve Windipoles.vFr(Windipoles.curCirc)(tI + 0)
+                ReDim Preserve Windipoles.vFr(Windipoles.curCirc)(tI - 1)
                 Dim p As Point() = {New Point(posx.X, posx.Y), New Point(0, 0)}
 
-                If N > 9 OrElse N < 2 Then
-                    Return False
-                End If
                 tbN.Text = N.ToString
 
                 Dim s1 As Integer = IIf(A(2) > A(1), 1, 2)
@@ -1132,10 +1139,11 @@ Namespace WinDipoles
             Catch ex As Exception
                 dlg_Log.logfile(ex, "")
                 Dim sErr As String = ex.ToString
+                Return False
             End Try
 
-            ' Errors in the layout block are only logged, and True is still returned, so DoApply
-            ' records the step.
+            ' Errors in the layout block are logged and return False, so DoApply puts the
+            ' circuit back.
             Return True
         End Function
         ''' <summary>
@@ -1194,7 +1202,7 @@ Namespace WinDipoles
         Public Function get_Fc_BW() As Boolean
             Dim F_c As Double = F(1)
             Dim Bw As Double = F(2)
-            Dim F_low As Double, F_high As Double
+            Dim F_low As Double = A(1), F_high As Double = A(2)
             If F_low * F_high <> 0 Then
                 F_c = (F_low + F_high) / 2
                 Bw = Math.Abs(F_high - F_low)
