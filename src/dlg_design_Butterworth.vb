@@ -110,6 +110,7 @@ New Double() {0.3129, 0.9080, sqr2, 1.782, 1.9754, 1.9754, 1.782, sqr2, 0.908, 0
             Windipoles.BLSelIndex = bl
             bDone = False
         End If
+        Dim sBefore As String = Windipoles.aStrCircuito()
 
         ' Both branches end in AddButterworth. S < 2 also includes the notch (S = -3).
         If S < 2 Then
@@ -136,6 +137,7 @@ New Double() {0.3129, 0.9080, sqr2, 1.782, 1.9754, 1.9754, 1.782, sqr2, 0.908, 0
             End If
         End If
 
+        If Not res Then Windipoles.parseCircuitoDsp(sBefore)
         ' Redrawn even when the design failed.
         Windipoles.wd.DSP()
         Return res
@@ -440,7 +442,7 @@ New Double() {0.3129, 0.9080, sqr2, 1.782, 1.9754, 1.9754, 1.782, sqr2, 0.908, 0
 
     ''' <summary>
     ''' Builds the ladder from F, A, N and R, adds resonance panels and a label, and moves the loads
-    ''' to the end. Returns False only for a missing or out-of-range order or a zero spec.
+    ''' to the end. Returns False for a missing or out-of-range order, a zero spec or an error.
     ''' </summary>
     Public Function AddButterworth() As Boolean
         If S = 2 OrElse S = -3 Then
@@ -847,6 +849,7 @@ New Double() {0.3129, 0.9080, sqr2, 1.782, 1.9754, 1.9754, 1.782, sqr2, 0.908, 0
 
         Catch ex As Exception
             Dim e1 As String = ex.ToString
+            Return False
         End Try
         Return True
     End Function
