@@ -179,7 +179,7 @@ Public Class C_Analyse
                 rw(port(g)) = s : vc(port(g)) = s
             End If
         Next
-        Dim pLd = port(2)
+        Dim pLd = port(enum_groupRLC.load)
         kinds(rw(pLd)) = varIDs.V3
         If shortLd Then
             ' the port is at 0 V and its column becomes the current into the short
@@ -256,10 +256,10 @@ Public Class C_Analyse
         Next
         ' With both ports on one node the source port gets an unknown of its own, equal to the
         ' node's voltage: grafico.getPoints negates the source-port value in place.
-        Dim rSrc = rw(port(1))
-        If grp = 0 AndAlso port(1) = port(2) Then
+        Dim rSrc = rw(port(enum_groupRLC.source))
+        If grp = 0 AndAlso port(enum_groupRLC.source) = port(enum_groupRLC.load) Then
             rSrc = slot(-2, varIDs.V1)
-            add(rSrc, rSrc, "1", False) : add(rSrc, vc(port(1)), "1", True)
+            add(rSrc, rSrc, "1", False) : add(rSrc, vc(port(enum_groupRLC.source)), "1", True)
         End If
         Dim nEq = ids.Count
         r.A = New RPN(nEq - 1, nEq - 1) {} : r.b = New RPN(nEq - 1) {}

@@ -65,12 +65,12 @@ Public Class complejos
 
 #Region "text"
     ''' <summary>
-    ''' Plain en-US text without exponent: "3", "-0.5", "2i", "(1.5-2i)". b False skips the
+    ''' Plain en-US text without exponent: "3", "-0.5", "2i", "(1.5-2i)". bRound False skips the
     ''' rounding, for text that is parsed again as a value.
     ''' </summary>
-    Public Function aStr(nID As Integer, Optional b As Boolean = True) As String
+    Public Function aStr(nID As Integer, Optional bRound As Boolean = True) As String
         Dim re As Double = C(0), im As Double = C(1)
-        If b AndAlso redondeo Then
+        If bRound AndAlso redondeo Then
             Dim m As Double = Math.Max(Math.Abs(re), Math.Abs(im))
             re = redondear(re, m) : im = redondear(im, m)
         End If
@@ -78,14 +78,14 @@ Public Class complejos
         If re = 0 Then Return numStr(im) & "i"
         Return Replace("(" & numStr(re) & "+" & numStr(im) & "i)", "+-", "-")
     End Function
-    Public Function aStrDecimal(nID As Integer, b As Boolean) As String
-        Return aStr(nID, b)
+    Public Function aStrDecimal(nID As Integer, bRound As Boolean) As String
+        Return aStr(nID, bRound)
     End Function
     ''' <summary>
-    ''' All digits unless b is True.
+    ''' All digits unless bRound is True.
     ''' </summary>
-    Public Function aStrTodo(nID As Integer, Optional b As Boolean = False) As String
-        Return aStr(nID, b)
+    Public Function aStrTodo(nID As Integer, Optional bRound As Boolean = False) As String
+        Return aStr(nID, bRound)
     End Function
     Private Shared Function redondear(x As Double, m As Double) As Double
         If Math.Abs(x) < m * 0.0000000001 Then Return 0
@@ -127,11 +127,11 @@ Public Class complejos
         Return New complejos(k * a.C(0), k * a.C(1))
     End Function
     ''' <summary>
-    ''' a/b; b = 0 throws message 28 (division by zero).
+    ''' a/b; b = 0 throws E.division_by_zero.
     ''' </summary>
     Public Shared Function opDiv(nID As Integer, a As complejos, b As complejos) As complejos
         Dim d As Double = b.norm
-        If d = 0 Then Throw New Exception(messages.msg(nID, 28))
+        If d = 0 Then Throw New Exception(messages.msg(nID, E.division_by_zero))
         Return New complejos((a.C(0) * b.C(0) + a.C(1) * b.C(1)) / d, (a.C(1) * b.C(0) - a.C(0) * b.C(1)) / d)
     End Function
     Public Shared Operator /(a As complejos, b As complejos) As complejos
