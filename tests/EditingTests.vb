@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports WinDipoles.Windipoles
 
-' Editing jobs on the started form: toolbar/menu handlers, then the canvas's own mouse handlers and
+' Canvas editing on the started form: toolbar/menu handlers, then the canvas's own mouse handlers and
 ' All_KeyDown, as the user's clicks and keys reach them. Canvas points are panel coordinates; the
 ' grid points are 10·k − 1 (the source's output node is (99,49), the load's input (559,49)).
 Public Class EditingTests

@@ -68,7 +68,7 @@ Public Class FilterTests
     End Sub
 
     ' Chebyshev II, default specification (N = 3): shunt C, series L, shunt C; their values are
-    ' not checked (the synthesis gives no usable values, see the report).
+    ' not checked (the synthesis gives no usable values).
     <Fact>
     Sub ChebyshevII()
         Design(Function(f) f.ChebyshevIIToolStripMenuItem, "C L C", "Add Chebyshev II", "btnCancel")
@@ -81,8 +81,8 @@ Public Class FilterTests
         Design(Function(f) f.CauerStripMenuItem4, "L237.2 C447.9 L1272.2 L237.2", "Add Cauer", "btnCancel", "rbHP", "tbF2", "6.667m")
     End Sub
 
-    ' Bessel, default N = 3 low pass at 10 MHz: shunt C, series L, shunt C (values not checked,
-    ' see the report).
+    ' Bessel, default N = 3 low pass at 10 MHz: shunt C, series L, shunt C (values not
+    ' checked).
     <Fact>
     Sub Bessel()
         Design(Function(f) f.BesselToolStripMenuItem, "C L C", "Add Bessel", "btnCancel")
