@@ -220,9 +220,10 @@ Partial Public Class Windipoles
                         Case enum_RLC.oblicuo
                     End Select
 
-                    If bCambiaOrientacion Then
+                    If bCambiaOrientacion AndAlso cur_vRLC.group <> enum_groupRLC.source AndAlso cur_vRLC.group <> enum_groupRLC.load Then
                         ' A turned part is deleted and re-created at the same start point with the
                         ' opposite orientation. Only its value is carried over to the new part.
+                        ' Source and load parts are not deleted, so they are not turned either.
                         wd.delRLCByID(False, Nothing, True, False)
                         Dim value As Double = cur_vRLC.value
                         Dim puntos2(1) As Point

@@ -170,6 +170,17 @@ Public Class EditingTests
         Assert.DoesNotContain(r, vRLC(0))
     End Sub
 
+    ' Space on the load's R leaves it alone: the source and load parts are not turned, nor copied.
+    <Fact>
+    Sub Space_leaves_a_load_part_alone()
+        Dim f = Fresh0()
+        Dim n = vRLC(0).Length
+        Key(Keys.ControlKey Or Keys.Control) : Click(619, 79)
+        Assert.Equal("R load True", $"{cur_vRLC.tipo} {cur_vRLC.group} {cur_vRLC.bSelected}")
+        Key(Keys.Space)
+        Assert.Equal(n, vRLC(0).Length)
+    End Sub
+
     ' Right-click a part, Convert to > Capacitance / Wire; the load's R cannot be converted.
     <Fact>
     Sub Convert_a_part()
