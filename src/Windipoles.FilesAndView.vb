@@ -116,7 +116,7 @@ Partial Public Class Windipoles
 
             ' Snapshot of the circuit text as loaded. Saving stores the written text here in the
             ' same way.
-            ReDim Preserve oldCircuit(curCirc)
+            If oldCircuit.Length <= curCirc Then ReDim Preserve oldCircuit(curCirc)
             oldCircuit(curCirc) = aStrCircuito()
         Catch ex As Exception
             dlg_Log.logfile(ex, "")

@@ -179,6 +179,20 @@ Public Class FileAndLabelTests
         Handler("TabContext_MouseClick", f.CloseToolStripMenuItem)
     End Sub
 
+    ' A file opened into a tab that has tabs after it (a right-button drop) keeps their saved text,
+    ' so closing the last, unchanged one asks nothing.
+    <Fact>
+    Sub Opening_into_an_earlier_tab_keeps_the_later_tabs_saved_text()
+        Dim f = NewTab(), p = Tmp("earlier.wdp"), k = curCirc
+        IO.File.WriteAllText(p, f.aStrCircuito())
+        NewTab()
+        f.TabControl1.SelectedIndex = k
+        f.OpenFiles({p}, 2)
+        f.TabControl1.SelectedIndex = k + 1
+        Modal(Sub() Handler("TabContext_MouseClick", f.CloseToolStripMenuItem))
+        Assert.Equal(k + 1, f.TabControl1.TabCount)
+    End Sub
+
     ' Yes to saving a changed tab that was never saved asks for a file name before the tab goes.
     <Fact>
     Sub Closing_a_changed_new_tab_with_Yes_saves_it_under_a_name_asked_for()
