@@ -108,7 +108,8 @@ Partial Public Class Windipoles
             If state(iCount) Is Nothing Then
                 vLB1(iCount) = New ToolStripComboBox()
                 state(iCount) = New C_Estado(Me)
-                AddHandler vLB1(0).KeyDown, AddressOf ToolStripLB1_KeyDown
+                AddHandler vLB1(iCount).KeyDown, AddressOf ToolStripLB1_KeyDown
+                AddHandler vLB1(iCount).SelectedIndexChanged, AddressOf ToolStripLB1_SelectedIndexChanged
             Else
                 state(curCirc).guardaEstado("Open file", False)
             End If
