@@ -143,7 +143,7 @@ Public Class C_SistEcsLineales
                         ' saltó algunas Fr,
                         ' --> no son coherentes con almacenadas en iMin
                         If iMin(in1) > 1 AndAlso
-                        s2p(in1).fr(iMin(in1) - 2) > frDips Then
+                        s2p(in1).fr(iMin(in1) - 2) > Fr Then
                             iMin(in1) = 0
                             cambió_de_iMin = True
                         End If
