@@ -161,13 +161,13 @@ Public Class C_PanelB : Inherits Panel
                 e.Graphics.Restore(gs)
                 If t <> crc AndAlso t < overlappingclrs.Length Then p.Dispose() : g.Dispose()
                 If Not bDspMrkB Then Continue For
+                ' Markers are only evaluated for the current circuit.
+                If t <> crc Then Continue For
                 ' Legend text and height are rebuilt from scratch. Each entry adds 15 px to a 5 px
                 ' start, so 3 entries give 50 px.
                 pnlMrk.Height = 1
                 txtMrk = ""
                 Dim dY As Integer = 5
-                ' Markers are only evaluated for the current circuit.
-                If t <> crc Then Continue For
                 Dim iFr2()() As Integer = vFr2
                 Dim v3(3) As Integer, k As Integer
                 For k = 0 To iFr2.GetLength(0) - 1

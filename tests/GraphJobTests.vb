@@ -244,6 +244,24 @@ Public Class GraphJobTests
         MainForm.Modal(Sub() MainForm.Handler("TabContext_MouseClick", f.CloseToolStripMenuItem), Sub(d) d.DialogResult = DialogResult.No)
     End Sub
 
+    ' Back on tab 0 with its Zin marker and a later tab overlaid, the Zin/Zout box still lists the
+    ' marker.
+    <Fact>
+    Sub Zin_marker_with_later_tab_overlaid()
+        Dim f = Series(enum_RLC.R, 100)
+        AddMarker(4)
+        f.NewToolStripMenuItem.PerformClick() : Plot()
+        Dim n = curCirc
+        f.TabControl1.SelectedIndex = 0 : Plot()
+        Dim item = f.OverlapMenuItem.DropDownItems.OfType(Of ToolStripMenuItem).Single(Function(m) CStr(m.Tag) Like "*|" & n)
+        item.PerformClick() : Plot() : panelB.Refresh()
+        Dim txt As String = GetType(C_PanelB).GetField("txtMrk", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(panelB)
+        item.PerformClick()
+        f.TabControl1.SelectedIndex = n
+        MainForm.Modal(Sub() MainForm.Handler("TabContext_MouseClick", f.CloseToolStripMenuItem), Sub(d) d.DialogResult = DialogResult.No)
+        Assert.StartsWith("Mrk1 ", txt)
+    End Sub
+
     ' In a new tab (open circuit), Overlap ▸ <tab 0> also analyses tab 0 (series 100 ohm,
     ' -6.02 dB), and with the gain markers hidden the new tab's own curve too; Overlap colors
     ' applies a picked colour at once and Cancel puts the old one back.
