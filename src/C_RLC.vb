@@ -1141,9 +1141,7 @@ salta:
         End Select
         If tipo = tipoNue Then Exit Sub
         tipo = CType(tipoNue, enum_RLC)
-        Dim rlc As New C_RLC(panel1, value, tipoNue, ptLinea(0), ptLinea(1), bBlocked, tipo2)
-        rlc.index = index
-        rlc.name = "RLC" + (0 + index).ToString
+        Nuevo2(Point.Add(location, ptLinea(0)), Point.Add(location, ptLinea(1)))
     End Sub
 
     ''' <summary>
