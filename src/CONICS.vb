@@ -339,17 +339,18 @@ Public Class Parabola
     Shared Function tryParseParabola(ByRef cnc As Conic) As Boolean
         Dim pbla As New Parabola
         Try
-            ' Together with the classification test h*h = a*b, this passes only when h = 0 and a*b
-            ' = 0, meaning there is no cross term and one squared term is absent.
-            If cnc.h * cnc.h <> 4 * cnc.a * cnc.b Then Return False
+            ' The same test as the classification: h is half the cross coefficient, so h*h = a*b.
+            If cnc.h * cnc.h <> cnc.a * cnc.b Then Return False
             Dim sc As Double = cnc.a + cnc.b
             With pbla
                 .cnc = cnc
                 ' The coefficients are divided by a + b, so the argument of Asin lies within 0
                 ' to 1.
                 .alpha = Math.Asin(Math.Sqrt(cnc.a / sc)) - Math.PI / 2
-                .y0 = (cnc.f / sc + cnc.g / sc * Math.Tan(.alpha)) / (Math.Cos(.alpha) - Math.Sin(.alpha) * Math.Tan(.alpha))
-                .p = (.y0 * Math.Sin(.alpha) - cnc.g / sc) / Math.Cos(.alpha)
+                ' A positive cross term turns the axis the other way.
+                If cnc.h > 0 Then .alpha = -.alpha
+                .y0 = (cnc.f / sc + cnc.g / sc * Math.Tan(.alpha)) / (Math.Cos(.alpha) + Math.Sin(.alpha) * Math.Tan(.alpha))
+                .p = (cnc.f * Math.Sin(.alpha) - cnc.g * Math.Cos(.alpha)) / sc
                 ' When p is zero, this gives Infinity or NaN rather than throwing.
                 .x0 = (.y0 * .y0 - cnc.c / sc) * 0.5 / .p
                 .directriz = -.x0 - .p / 2
