@@ -975,6 +975,8 @@ lNxt:
             For j = 0 To vbUsed.Length - 1
                 If Not vbUsed(j) Then
                     vNewoutput(i) = vOutput(j)
+                    ' eval reads each value at its entry's position, so the values move with them.
+                    Me.vCjo(i) = Me.vCjo(j)
                     i += 1
                 End If
             Next

@@ -21,4 +21,13 @@ Public Class RPNTests
         Assert.Equal(2.98, cell.eval().Re, 10)
         Assert.Equal(2.98, cell.eval().Re, 10)
     End Sub
+
+    ' ASTold, RPN's sibling: opReduce folds 2*3 and drops entries, and eval still reads x+6.
+    <Fact>
+    Sub ASToldEvalAfterReduce()
+        Dim ast As ASTold = ASTold.parse("x+2*3")
+        ast.opReduce()
+        ASTold.vVarsCjos = {New ComplexOld(1)}
+        Assert.Equal(7, ast.eval().Re, 10)
+    End Sub
 End Class
