@@ -720,11 +720,11 @@ lNxt:
                                     'Does not exist the secant, it is c(x)=1/cos(x)
                                     eval = New ComplexOld(1, 0) / ComplexOld.opCos(a)
                                 Case 20
-                                    eval.Re = Math.Floor(a.Re)
+                                    eval = New ComplexOld(Math.Floor(a.Re), a.Im)
                                 Case 21
                                     ' Math.Round rounds halves to even: 2.5 gives 2 and 3.5 gives
                                     ' 4.
-                                    eval.Re = Math.Round(a.Re)
+                                    eval = New ComplexOld(Math.Round(a.Re), a.Im)
                                 Case 22
                                     eval = a ^ (1 / 2)
                                 Case 23

@@ -30,4 +30,11 @@ Public Class RPNTests
         ASTold.vVarsCjos = {New ComplexOld(1)}
         Assert.Equal(7, ast.eval().Re, 10)
     End Sub
+
+    ' floor gives a new value: the variable it reads keeps 2.5 for the rest of the formula.
+    <Fact>
+    Sub ASToldFloorKeepsVariable()
+        ASTold.vVarsCjos = {New ComplexOld(2.5)}
+        Assert.Equal(4.5, ASTold.parse("floor(x)+x").eval().Re, 10)
+    End Sub
 End Class
