@@ -529,9 +529,9 @@ siguiente:
                             Case 19
                                 c = New ComplexOld(1, 0) / ComplexOld.opCos(varParam)
                             Case 20
-                                c.Re = Math.Floor(varParam.Re)
+                                c = New ComplexOld(Math.Floor(varParam.Re), varParam.Im)
                             Case 21
-                                c.Re = Math.Round(varParam.Re)
+                                c = New ComplexOld(Math.Round(varParam.Re), varParam.Im)
                             Case 22
                                 c = varParam ^ 0.5
                             Case 23

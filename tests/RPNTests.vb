@@ -22,6 +22,13 @@ Public Class RPNTests
         Assert.Equal(2.98, cell.eval().Re, 10)
     End Sub
 
+    ' floor gives a new value: the variable it reads keeps 2.5 for the rest of the formula.
+    <Fact>
+    Sub FloorKeepsVariable()
+        RPN.vVarsCjos = {New ComplexOld(2.5)}
+        Assert.Equal(4.5, RPN.parse("floor(x)+x", True).eval().Re, 10)
+    End Sub
+
     ' ASTold, RPN's sibling: opReduce folds 2*3 and drops entries, and eval still reads x+6.
     <Fact>
     Sub ASToldEvalAfterReduce()
