@@ -54,10 +54,11 @@ Public Class C_Eval4
             Dim i As Integer
             Dim iRet As Integer
             Dim iCg As Integer
-            ' Each pass evaluates one bracket group from ini+1 and stores the result at ini+1. It
-            ' then blanks every other token from j1 to fin, so later groups see the group as a
-            ' single value slot. The constructor wraps the equation in parentheses, so the whole
-            ' expression is also a group. The result of the last group processed is returned.
+            ' Each pass evaluates one bracket group from ini+1 and stores the result at ini+1, or,
+            ' for a function call, the function's value at the name's slot. It then blanks every
+            ' other token from j1 to fin, so later groups see the group as a single value slot.
+            ' The constructor wraps the equation in parentheses, so the whole expression is also a
+            ' group. The result of the last group processed is returned.
             For i = 0 To cnfcpy.retVal1.Length - 1
                 iRet = 9999 - cnfcpy.retValDepth(i)
                 ini = cnfcpy.retVal1(i)
@@ -69,7 +70,8 @@ Public Class C_Eval4
                 Dim j1 As Integer
                 Dim iCgFn As Integer
                 If cnfcpy.retIsFn(i) = 1 Then
-                    j1 = ini - 2
+                    j1 = ini - 1
+                    fuctFound = j1
                     iCgFn = fuctFound
                     vExpr(fuctFound) = altresFuncions(iCgFn, vExpr(ini + 1))
                 Else
@@ -78,7 +80,7 @@ Public Class C_Eval4
 
 
                 For j As Integer = j1 To fin
-                    If j <> ini + 1 AndAlso j <> fuctFound Then
+                    If j <> If(fuctFound = -1, ini + 1, fuctFound) Then
                         cnf.vEqFactor(j) = ""
                     End If
                 Next
@@ -267,7 +269,7 @@ lb:
 
     ''' <summary>
     ''' "e" and "pi" take no argument and advance one token. Other names skip the name and the next
-    ''' token, then read a single token as the argument.
+    ''' token, then take arg, the value of the bracket group, as the argument.
     ''' </summary>
     Private Function altresFuncions(ByRef iCg As Integer, arg As complejos) As complejos
         altresFuncions = Nothing
@@ -294,7 +296,7 @@ lb:
                         iCg += 1
                         sg *= -1
                     End While
-                    cjo = New complejos(cnf.vEqFactor(iCg))
+                    cjo = New complejos(arg)
                     If sg = -1 Then
                         cjo.opChgSgn()
                     End If

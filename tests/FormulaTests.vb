@@ -12,6 +12,14 @@ Public Class FormulaTests
         Assert.Equal(9.0 / 0.7, v, 6)
     End Sub
 
+    ' C_Eval4 (C_Label.vb) evaluates at x with conforma's groups: a function's value takes the
+    ' place of its name and brackets, and the rest of the formula still counts.
+    <Fact>
+    Sub Eval4FunctionGroup()
+        Dim v As complejos = New C_Eval4(New CSender(0, False), "2*sin(x+1)+1", False).eval(New complejos(0.5, 0))
+        Assert.Equal(2 * Math.Sin(1.5) + 1, v.C(0), 10)
+    End Sub
+
     ' Own nID per case: formulas2 keeps the first error text of each nID.
     <Theory>
     <InlineData(11, "9.0 / 0.7 *", "missing an operand")>
