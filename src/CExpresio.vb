@@ -130,7 +130,8 @@ Public Class CExpresio 'una variable determinada puede tener varias expresiones 
                 Dim f As CFactor = a(i) : f.coef = complejos.opSuma(f.coef, fac.coef) : Exit Sub
             End If
         Next
-        If fac.coef IsNot Nothing AndAlso Not fac.coef.esCero Then a.Add(fac)
+        ' A copy is appended, so the list never shares a term with the expression fac came from.
+        If fac.coef IsNot Nothing AndAlso Not fac.coef.esCero Then a.Add(New CFactor(fac))
     End Sub
 
     ''' <summary>

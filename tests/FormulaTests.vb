@@ -20,6 +20,16 @@ Public Class FormulaTests
         Assert.Equal(2 * Math.Sin(1.5) + 1, v.C(0), 10)
     End Sub
 
+    ' CExpresio.opSuma: 1 + x takes the x term, and adding another x to the sum leaves x alone.
+    <Fact>
+    Sub SumLeavesAddendAlone()
+        Dim a As CExpresio = New formulas2(0, "1", False).ret, b As CExpresio = New formulas2(0, "x", False).ret
+        a.opSuma(b, b.vars, False)
+        a.opSuma(New formulas2(0, "x", False).ret, b.vars, False)
+        Assert.Equal("1+2*x", CExpresio.aStr2(a, b.vars, False))
+        Assert.Equal("x", CExpresio.aStr2(b, b.vars, False))
+    End Sub
+
     ' Own nID per case: formulas2 keeps the first error text of each nID.
     <Theory>
     <InlineData(11, "9.0 / 0.7 *", "missing an operand")>
