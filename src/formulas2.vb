@@ -1871,7 +1871,10 @@ salir:
                     ret = vExpr(iCg)
                 Else
                     fCg = vEqFactor(iCg)
-                    While iCg + 2 < fin AndAlso vEqFactor(iCg + 1) = "," AndAlso Regex.IsMatch(vEqFactor(iCg + 2), "[0-9\.eE\+\-]")
+                    ' Outside any bracket group (fin is then the whole length), a comma before a number
+                    ' is read as a thousands separator, so 1,000 is 1000. Inside a group it separates
+                    ' vector elements.
+                    While iCg + 2 < fin AndAlso fin = vEqFactor.Length AndAlso vEqFactor(iCg + 1) = "," AndAlso Regex.IsMatch(vEqFactor(iCg + 2), "[0-9\.eE\+\-]")
                         iCg += 2
                         fCg &= vEqFactor(iCg)
                     End While

@@ -30,6 +30,12 @@ Public Class FormulaTests
         Assert.Equal("x", CExpresio.aStr2(b, b.vars, False))
     End Sub
 
+    ' A comma list in brackets is a vector of its elements: (1,2,3)*(4,5,6) = 4+10+18.
+    <Fact>
+    Sub VectorOfNumbers()
+        Assert.Equal("32", New formulas2(0, "(1,2,3)*(4,5,6)", False).retEq)
+    End Sub
+
     ' Own nID per case: formulas2 keeps the first error text of each nID.
     <Theory>
     <InlineData(11, "9.0 / 0.7 *", "missing an operand")>
