@@ -75,7 +75,7 @@ Partial Class dlg_MultiplyDivide
         'OK_Button
         '
         Me.OK_Button.Anchor = System.Windows.Forms.AnchorStyles.None
-        Me.OK_Button.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.OK_Button.DialogResult = System.Windows.Forms.DialogResult.None
         Me.OK_Button.Location = New System.Drawing.Point(4, 4)
         Me.OK_Button.Margin = New System.Windows.Forms.Padding(4)
         Me.OK_Button.Name = "OK_Button"

@@ -78,7 +78,7 @@ Partial Class dlg_MultiplyLCorR
         'OK_Button
         '
         Me.OK_Button.Anchor = System.Windows.Forms.AnchorStyles.None
-        Me.OK_Button.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.OK_Button.DialogResult = System.Windows.Forms.DialogResult.None
         Me.OK_Button.Location = New System.Drawing.Point(4, 5)
         Me.OK_Button.Margin = New System.Windows.Forms.Padding(4, 5, 4, 5)
         Me.OK_Button.Name = "OK_Button"

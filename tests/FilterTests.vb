@@ -126,6 +126,20 @@ Public Class FilterTests
         Assert.Equal(2, f.ToolStripLB1.Items.Count)
     End Sub
 
+    ' OK on a formula the engine rejects does not set the dialog's result, so the modal dialog
+    ' stays open for a corrected formula (both scaling dialogs).
+    <Theory>
+    <InlineData(False, "tbExpression")>
+    <InlineData(True, "tbMultL")>
+    Sub ScalingOkOnBadFormulaStaysOpen(lcr As Boolean, box As String)
+        Dim f = MainForm.Fresh()
+        ViaMenu(If(lcr, f.MultiplyLCorR, f.MultiplydivideByToolStripMenuItem), Sub(d)
+                                                                                  Fill(d, box, "2*(3")
+                                                                                  Click(d, "OK_Button")
+                                                                                  Assert.Equal(DialogResult.None, d.DialogResult)
+                                                                              End Sub)
+    End Sub
+
     ' Each kind by its own factor (R including source and load); a second Apply starts again
     ' from the values the dialog opened with.
     <Fact>
