@@ -4,6 +4,8 @@ Imports System.IO
 Namespace WinDipoles
 Public Class dlg_Log
     Private Shared path As String = ""
+    ' The lines of the file beyond those shown, written back after the text box on OK.
+    Private sRest As String = ""
 
     Shared Sub New()
         Dim parts As String() = Split(Application.ExecutablePath, IO.Path.DirectorySeparatorChar)
@@ -16,12 +18,11 @@ Public Class dlg_Log
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Try
 
-            ' OK replaces the whole file with the text box, so any lines beyond those loaded are
-            ' dropped.
+            ' OK replaces the whole file with the text box and the lines beyond those loaded.
             Dim fs As FileStream = New FileStream(path, FileMode.Create, FileAccess.Write, FileShare.Read)
             Try
             Dim writer As StreamWriter = New StreamWriter(fs)
-            writer.Write(TextBox1.Text)
+            writer.Write(TextBox1.Text & sRest)
             writer.Close()
             Finally
                 fs.Close()
@@ -96,6 +97,7 @@ Public Class dlg_Log
                 i = i + 1
             Loop Until i > 200
             TextBox1.Text = str
+            sRest = reader.ReadToEnd()
             reader.Close()
             fs.Close()
 
@@ -110,6 +112,7 @@ Public Class dlg_Log
 
     Private Sub btnClear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClear.Click
         TextBox1.Text = ""
+        sRest = ""
     End Sub
 End Class
 End Namespace

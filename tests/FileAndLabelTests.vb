@@ -338,6 +338,22 @@ Public Class FileAndLabelTests
         Assert.Equal(0, New IO.FileInfo(p).Length)
     End Sub
 
+    ' The dialog shows the first 201 lines of a longer log; OK writes them back followed by the
+    ' later entries (the log is left empty for the next test).
+    <Fact>
+    Sub Logfile_Ok_keeps_the_entries_beyond_those_shown()
+        Dim f = Started()
+        Dim p = CStr(GetType(dlg_Log).GetField("path", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing))
+        IO.File.WriteAllText(p, "")
+        For i = 1 To 150 : dlg_Log.logfile(Nothing, "entry " & i) : Next
+        Using OnDialog(Sub(d) Click(d, "Ok"))
+            Handler("LogfileToolStripMenuItem_Click", f.LogfileToolStripMenuItem)
+        End Using
+        Dim txt = IO.File.ReadAllText(p)
+        IO.File.WriteAllText(p, "")
+        Assert.EndsWith("entry 150" & vbCrLf, txt)
+    End Sub
+
     <Fact>
     Sub About_shows_version_and_date()
         Dim f = Started(), txt = ""
