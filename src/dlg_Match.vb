@@ -424,12 +424,15 @@ Partial Public Class dlg_Match
                 End Select
             End If
             '======
-            Dim s As String = Regex.Replace(tbMatchFr.Text, "[a-zA-Z]", "")
+            ' The letters are dropped except an exponent's "e" before its digits, so "2e7" reads as
+            ' getFr2 reads it.
+            Dim s As String = Regex.Replace(tbMatchFr.Text, "[a-df-zA-DF-Z]|[eE](?![-+]?[0-9])", "")
             Dim d As Double
             Try
                 d = Double.Parse(s, us)
             Catch ex As Exception
                 MsgBox("Invalid frequency")
+                Exit Function
             End Try
 
             Fr2a = Fr2a * d

@@ -313,6 +313,23 @@ Public Class GraphJobTests
         Assert.Equal("R50 R200 L C", T.Parts(False))
     End Sub
 
+    ' The matching frequency typed as 2e7 gives the same L-section as 20M; a text that is no
+    ' number is refused with a message and leaves no result to apply.
+    <Fact>
+    Sub Impedance_matching_frequency_texts()
+        Dim f = Series(enum_RLC.connector, 0)
+        vRLC(0).Single(Function(c) c.group = enum_groupRLC.load AndAlso c.tipo = enum_RLC.R).value = 200
+        f.mnImpedanceMatching.PerformClick()
+        Dim d = Application.OpenForms.OfType(Of dlg_Match).Last, w = 2 * Math.PI * 20000000.0
+        T.Fill(d, "tbMatchFr", "2e7") : T.Click(d, "btnCalculate")
+        Dim r = T.Ctl(Of TextBox)(d, "tbResult").Lines.Where(Function(s) s Like "[CL] = *").Select(Function(s) Val(Mid(s, 5))).ToArray
+        Assert.Equal({1.0, 1.0}, {r(0) * 200 * w, r(1) * w / 50}.Select(Function(v) Math.Round(v / Math.Sqrt(3), 6)))
+        T.Fill(d, "tbMatchFr", "abc")
+        MainForm.Modal(Sub() T.Click(d, "btnCalculate"), Sub(m) m.Close())
+        Assert.Equal("", T.Ctl(Of TextBox)(d, "tbResult").Text)
+        T.Click(d, "btnCancel")
+    End Sub
+
     ' File ▸ Save Image ▸ Network's / Gain's / Zout/in image write PNG files the size of
     ' the canvas and of the two graphs (each dialog opens in the circuit file's empty folder).
     <Fact>
