@@ -251,6 +251,8 @@ Public Class dlg_design_FixedValues
             If S = 1 OrElse S = -1 Then
                 If lastI <> -100 AndAlso lastI <> 1 AndAlso lastI <> -1 Then
                     cpytb2 = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}   ' Save copy of text box values
+                Else
+                    cpytb = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                 End If
                 lblFrAtt.Text = "Frequency    Attenuation"
                 lblF1.Text = "        F1"
@@ -273,6 +275,8 @@ Public Class dlg_design_FixedValues
             Else
                 If (lastI <> -100 AndAlso lastI = 1) OrElse lastI = -1 Then
                     cpytb = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}   ' Save copy of text box values
+                Else
+                    cpytb2 = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                 End If
                 ' In band modes the dB boxes are hidden and reused as read-only F Low and F High
                 ' displays, which get_F_low_High fills.

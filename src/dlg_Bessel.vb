@@ -243,6 +243,8 @@ Public Class dlg_Bessel
             If S = 1 OrElse S = -1 Then
                 If nHist <> -100 AndAlso nHist <> 1 AndAlso nHist <> -1 Then
                     cpytb2 = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
+                Else
+                    cpytb = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                 End If
                 lblFrAtt.Text = "Frequency"
                 lblF1.Text = "        F1"
@@ -259,6 +261,8 @@ Public Class dlg_Bessel
             Else
                 If Not (nHist = -100 OrElse nHist <> 1) OrElse nHist = -1 Then
                     cpytb = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
+                Else
+                    cpytb2 = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                 End If
                 tbdB1.Visible = False
                 tbdB2.Visible = False

@@ -230,12 +230,14 @@ New Double() {0.3129, 0.9080, sqr2, 1.782, 1.9754, 1.9754, 1.782, sqr2, 0.908, 0
             End If
 
             ' cpytb keeps the low/high pass texts and cpytb2 the band texts. Each set is saved
-            ' only when leaving its family.
+            ' when leaving its family, and the current one also when staying in it.
             If S = 1 OrElse S = -1 Then
                 ' para el filtro " de bajos " o "de altos"
                 If Not (oldS = 1 OrElse oldS = -1) Then
-                    ' ya he guardado como corresponde, no necesito volverlo a guardar.
+                    ' Leaving a band type saves its texts.
                     cpytb2 = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
+                Else
+                    cpytb = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                 End If
 
                 lblFrAtt.Text = "Frequency    Attenuation"
@@ -252,8 +254,10 @@ New Double() {0.3129, 0.9080, sqr2, 1.782, 1.9754, 1.9754, 1.782, sqr2, 0.908, 0
             Else
                 ' filtro de banda pasante
                 If oldS = 1 OrElse oldS = -1 Then
-                    ' ya he guardado como corresponde, no necesito volverlo a guardar.
+                    ' Leaving low or high pass saves its texts.
                     cpytb = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
+                Else
+                    cpytb2 = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                 End If
 
                 lblFrAtt.Text = ""

@@ -280,6 +280,8 @@ Public Class dlg_design_Cauer
             If S = 1 OrElse S = -1 Then
                 If index <> -100 AndAlso index <> 1 AndAlso index <> -1 Then
                     cpytb2 = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
+                Else
+                    cpytb = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                 End If
                 lblFrAtt.Text = "Frequency"
                 lblF1.Text = "        F1"
@@ -297,6 +299,8 @@ Public Class dlg_design_Cauer
             Else
                 If Not (index = -100 OrElse index <> 1) OrElse index = -1 Then
                     cpytb = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
+                Else
+                    cpytb2 = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                 End If
                 ' Band types hide the dB boxes and reuse them, read-only, for the computed lower
                 ' and upper edges.

@@ -264,6 +264,8 @@ Namespace WinDipoles
                 If S = 1 OrElse S = -1 Then
                     If FtLast <> -100 AndAlso FtLast <> 1 AndAlso FtLast <> -1 Then
                         cpytb2 = New String() {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
+                    Else
+                        cpytb = New String() {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                     End If
                     lblFrAtt.Text = "Frequency    Attenuation"
                     lblF1.Text = "        F1"
@@ -284,6 +286,8 @@ Namespace WinDipoles
                 Else
                     If Not (FtLast = -100 OrElse FtLast <> 1) OrElse FtLast = -1 Then
                         cpytb = New String() {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
+                    Else
+                        cpytb2 = New String() {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                     End If
                     tbdB1.Visible = False
                     tbdB2.Visible = False

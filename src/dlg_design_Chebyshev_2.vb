@@ -241,6 +241,8 @@ tbRipple_TextChanged_exit:
             If S = 1 OrElse S = -1 Then
                 If bCheckOld <> -100 AndAlso bCheckOld <> 1 AndAlso bCheckOld <> -1 Then
                     cpytb2 = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
+                Else
+                    cpytb = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                 End If
                 lblFrAtt.Text = "Frequency    Attenuation"
                 lblF1.Text = "        F1"
@@ -261,6 +263,8 @@ tbRipple_TextChanged_exit:
             Else
                 If (bCheckOld <> -100 AndAlso bCheckOld = 1) OrElse bCheckOld = -1 Then
                     cpytb = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
+                Else
+                    cpytb2 = {tbF1.Text, tbF2.Text, tbdB1.Text, tbdB2.Text}
                 End If
                 tbdB1.Visible = False
                 tbdB2.Visible = False

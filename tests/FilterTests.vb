@@ -88,6 +88,27 @@ Public Class FilterTests
         Design(Function(f) f.BesselToolStripMenuItem, "C L C", "Add Bessel", "btnCancel")
     End Sub
 
+    ' Switching the first element to series and back to shunt keeps the F2 typed for the low pass
+    ' (each filter dialog; the typed text is put back before the dialog closes).
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    <InlineData(2)>
+    <InlineData(3)>
+    <InlineData(4)>
+    Sub SeriesShuntKeepsTypedF2(i As Integer)
+        Dim f = MainForm.Fresh()
+        ViaMenu({f.ButterworthToolStripMenuItem, f.nmChebyshevI, f.ChebyshevIIToolStripMenuItem, f.CauerStripMenuItem4, f.BesselToolStripMenuItem}(i),
+                Sub(d)
+                    Dim tb = Ctl(Of TextBox)(d, "tbF2"), old = tb.Text
+                    tb.Text = "40m"
+                    Fill(d, "chkSeries", "chkShunt")
+                    Dim kept = tb.Text
+                    tb.Text = old
+                    Assert.Equal("40m", kept)
+                End Sub)
+    End Sub
+
     ' 9.0 / 0.7 scales every L and C but not the source and load resistors (the engine rounds the
     ' factor to 12.85714286 until a filter design turns its rounding off).
     <Fact>
