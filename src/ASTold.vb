@@ -70,7 +70,7 @@ Public Class ASTold
         sPatternNumber = "(?<num>(\d+)?([.]\d+)?([eE](\s+)?[-+]?\d+)?)"
         sPatternVar = "(?<var>[a-zA-Z_]+(\w+)?)"
         sI = sImag
-        sPaternImg = "(?<img>(?!(?i:" + sFnList + "))" + sI + ")"
+        sPaternImg = "(?<img>(?!(?i:" + sFnList + "))" + sI + "(?![a-zA-Z_]))"
 
         ' Alternation tries these left to right at each position. Operators, "i", functions and
         ' constants therefore win over the general variable pattern, so "sin" becomes a function,
@@ -240,7 +240,7 @@ Public Class ASTold
                                (ppr = vTipo.space)) Then GoTo lNxt
                             If j >= 9 Then
                                 If j = 9 Then ' Opening parenthesis, or implicit product as in (a)(b)
-                                    If (ppr = vTipo.Opertor AndAlso lastOp = 10) OrElse
+                                    If (lastOp = 10 AndAlso ppr <> vTipo.space AndAlso ppr <> vTipo.Cr) OrElse
                                         (ppr = vTipo.num) Then
                                         ' A synthetic "*" match goes into the next mc slot. c is
                                         ' stepped back so the current input match is read again
@@ -376,6 +376,7 @@ Public Class ASTold
                             ' is tokenised again and queued in the following mc slots, so it is
                             ' parsed like typed input.
                             ast.vSubstitutedElem(ast.iSubstElem) = ast.mc(ast.imc)
+                            bSubstRep = True
                             Dim insMc As MatchCollection = Regex.Matches(s, pattern)
                             Dim iIns As Integer
                             With ast
@@ -430,13 +431,13 @@ lCte:
 lSteps:
                 If Not bSubstRep Then
                     bSubstRep = False
-                    ' Parentheses do not update ppr, so the token before them decides unary minus
-                    ' and implicit products.
+                    ' Parentheses and substituted characters do not update ppr, so the token
+                    ' before them decides unary minus and implicit products.
                     If Tipo <> vTipo.Opertor OrElse lastOp < 9 Then
                         ppr = Tipo
                     End If
                 Else
-                    bSubstRep = True
+                    bSubstRep = False
                 End If
 lNxt:
                 ' Next match
@@ -464,10 +465,8 @@ lNxt:
             ReDim Preserve ast.vCjo(0 To ast.imc - 1)
 
         Catch ex As Exception
-
+            Throw ex
         End Try
-        ' Any exception above, including a missing parenthesis, ends up in the empty Catch. The
-        ' caller gets a partly filled ASTold, not an error.
         Return ast
 
     End Function ' Parse
@@ -662,6 +661,8 @@ lNxt:
                                     eval = a / b
                                 Case 6
                                     eval = a ^ b
+                                Case 7
+                                    eval = a / 100
                                 Case 8
                                     eval = New ComplexOld(1)
                                     ' Multiplies from Re down to 1: 4 gives 24, 3.5 gives
@@ -863,6 +864,8 @@ lNxt:
                                     eval = a / b
                                 Case 6
                                     eval = a ^ b
+                                Case 7
+                                    eval = a / 100
                                 Case 8
                                     eval = New ComplexOld(1)
                                     For dFact As Double = a.Re To 1 Step -1

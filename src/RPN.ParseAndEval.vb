@@ -91,10 +91,10 @@ Partial Public Class RPN
                             GoTo siguiente
                         ElseIf o2 >= 9 Then
                             If o2 = 9 Then
-                                ' A '(' after a number gets an implied '*', so "2(3)" becomes
-                                ' 2*(3). The '*' goes into the next mc slot and i steps back, so
+                                ' A '(' after a number or a ')' gets an implied '*', so "2(3)"
+                                ' becomes 2*(3). The '*' goes into the next mc slot and i steps back, so
                                 ' the same '(' is read again from mcc after it.
-                                If (tp0 = 0 AndAlso c = 10) OrElse tp0 = vTipo.num Then
+                                If (c = 10 AndAlso tp0 <> vTipo.space AndAlso tp0 <> vTipo.Cr) OrElse tp0 = vTipo.num Then
                                     Dim mcc2 As Text.RegularExpressions.MatchCollection = Text.RegularExpressions.Regex.Matches("*", pattern)
                                     RPNObj.mc(RPNObj.imc + 1) = mcc2.Item(0)
                                     i = i - 1
@@ -228,6 +228,7 @@ Partial Public Class RPN
                         Dim ich As Integer = Array.IndexOf(v2Substitute, matchStr)
                         matchStr = vSubstituteBy(ich)
                         RPNObj.vSubstitutedElem(RPNObj.iSubstElem) = tmpMc
+                        substituted = True
                         Dim mcc2 As Text.RegularExpressions.MatchCollection = Text.RegularExpressions.Regex.Matches(matchStr, pattern)
                         RPNObj.iSubstElem += 1
 
@@ -282,10 +283,11 @@ esConstante:
                 End Select
 
 continuar:
-                substituted = False
-                ' Parentheses do not update tp0, so the token before them still decides unary
+                ' Parentheses and substituted characters do not update tp0, so the token before
+                ' them still decides unary
                 ' signs and implied '*'. In "2*(-3)" the '-' still sees the '*' and becomes unary.
-                If tp <> 0 OrElse c < 9 Then tp0 = tp
+                If (tp <> 0 OrElse c < 9) AndAlso Not substituted Then tp0 = tp
+                substituted = False
 siguiente:
                 RPNObj.imc += 1
                 ' When no inserted token is waiting in the next slot, the next match is read from
@@ -471,6 +473,8 @@ siguiente:
                                 c = a / b
                             Case 6
                                 c = a ^ b
+                            Case 7
+                                c = a / 100
                             Case 8
                                 c = New ComplexOld(1.0)
                                 ' Multiplies a.Re, a.Re - 1, and so on while the factor is not
@@ -684,6 +688,8 @@ siguiente:
                                 c = a / b
                             Case 6
                                 c = a ^ b
+                            Case 7
+                                c = a / 100
                             Case 8
                                 c = New ComplexOld(1.0)
                                 For rep As Double = a.Re To 1.0 Step -1

@@ -104,7 +104,7 @@ Partial Public Class RPN
         sPatternNumber = "(?<num>(\d+)?([.]\d+)?([eE](\s+)?[-+]?\d+)?)"
         sPatternVar = "(?<var>[a-zA-Z_]+(\w+)?)" 'vars can be one char length.
         sI = sImag1
-        sPaternImg = "(?<img>(?!(?i:" & sPatternUserFn & "))" & sI & ")"
+        sPaternImg = "(?<img>(?!(?i:" & sPatternUserFn & "))" & sI & "(?![a-zA-Z_]))"
         'eliminando el espacio como break, esto obviaria espacios en cadenas.
         Dim vp = New String() {sPatternOperator, sPatternSpace, sPatternRet, sPaternImg, sPatternChars2Substitute, sPatternFn, sPatternConst, sPatternVar, sPatternNumber}
         pattern = "(" & Join(vp, "|") & ")"

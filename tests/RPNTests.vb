@@ -44,4 +44,32 @@ Public Class RPNTests
         ASTold.vVarsCjos = {New ComplexOld(2.5)}
         Assert.Equal(4.5, ASTold.parse("floor(x)+x").eval().Re, 10)
     End Sub
+
+    ' Both parsers read a text alike, and again after folding: a substituted minus after "*" is
+    ' unary, brackets side by side multiply, "%" is a hundredth, and a name starting with i is a
+    ' variable, not i times a name. x = 2.5.
+    <Theory>
+    <InlineData("2*–x", -5, 0)>
+    <InlineData("(x)(2)", 5, 0)>
+    <InlineData("50%", 0.5, 0)>
+    <InlineData("2*ix", 5, 0)>
+    Sub ParsersAgree(expr As String, re As Double, im As Double)
+        ASTold.vVarsCjos = {New ComplexOld(2.5)}
+        RPN.vVarsCjos = ASTold.vVarsCjos
+        Dim ast As ASTold = ASTold.parse(expr), cell As RPN = RPN.parse(expr, True)
+        For k As Integer = 1 To 2
+            For Each v As ComplexOld In {ast.eval(), cell.eval()}
+                Assert.Equal(re, v.Re, 10)
+                Assert.Equal(im, v.Im, 10)
+            Next
+            ast.opReduce()
+            cell.opReduce()
+        Next
+    End Sub
+
+    ' An unmatched ")" is an error, as in RPN, not a half-read formula.
+    <Fact>
+    Sub ASToldUnmatchedParenthesis()
+        Assert.Throws(Of Exception)(Function() ASTold.parse("1+2)"))
+    End Sub
 End Class
