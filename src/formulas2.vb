@@ -949,7 +949,7 @@ finCnf0:
                     Dim s As String = n.ToString(us)
                     While n - 1 > 1
                         n -= 1
-                        E1(0).factor(0).coef.c(0).opmult(New PrecisOld(sender1, n))
+                        E1(0).factor(0).coef.c(0) *= n
                         s &= "*" & n.ToString(us)
                     End While
 
@@ -969,6 +969,8 @@ finCnf0:
                         dlg_Log.logfile(ex, "")
                         Throw ex
                     End Try
+                    If E1(0).factor.Count > 0 Then E1(0).factor(0).coef.c(0) = E1(0).factor(0).coef.c(0) Mod E2(0).factor(0).coef.c(0)
+                    Me.postVerbose(E1(0), iniCg, iCg, "")
                 Case "^"
 
                     iCg += 1

@@ -36,6 +36,15 @@ Public Class FormulaTests
         Assert.Equal("32", New formulas2(0, "(1,2,3)*(4,5,6)", False).retEq)
     End Sub
 
+    ' Postfix operators of the scaling dialogs' formulas: "%" leaves the remainder of a division
+    ' and "!" the factorial.
+    <Theory>
+    <InlineData("7%3", "1")>
+    <InlineData("5!", "120")>
+    Sub RemainderAndFactorial(eq As String, result As String)
+        Assert.Equal(result, New formulas2(0, eq, False).retEq)
+    End Sub
+
     ' Own nID per case: formulas2 keeps the first error text of each nID.
     <Theory>
     <InlineData(11, "9.0 / 0.7 *", "missing an operand")>
