@@ -216,7 +216,7 @@ Partial Public Class Windipoles
                             If cur_vRLC.isHoriz Then nOrientationRLC = 1 Else If cur_vRLC.nOrientation = 1 Then cur_vRLC.isHoriz = True
                             bCambiaOrientacion = True : texto = "Gnd"
                         Case enum_RLC.link
-                            texto = "Link" : nOrientationRLC = Not cur_vRLC.nOrientation : bCambiaOrientacion = True
+                            texto = "Link" : nOrientationRLC = If(cur_vRLC.nOrientation = 0, 1, 0) : bCambiaOrientacion = True
                         Case enum_RLC.oblicuo
                     End Select
 

@@ -170,6 +170,17 @@ Public Class EditingTests
         Assert.DoesNotContain(r, vRLC(0))
     End Sub
 
+    ' Space turns an inductive coupler to orientation 1 and back to 0.
+    <Fact>
+    Sub Space_flips_a_coupler_between_0_and_1()
+        Dim f = Fresh0()
+        MainForm.Handler("btn_Click", f.AddInductiveCouplerToolStripMenuItem)
+        Key(Keys.Space)
+        Assert.Equal(1, vRLC(0).Last.nOrientation)
+        Key(Keys.Space)
+        Assert.Equal(0, vRLC(0).Last.nOrientation)
+    End Sub
+
     ' Space on the load's R leaves it alone: the source and load parts are not turned, nor copied.
     <Fact>
     Sub Space_leaves_a_load_part_alone()
