@@ -32,8 +32,9 @@ Partial Public Class Windipoles
                 fileName(curCirc) = nomFile
                 Dim spl2() As String = Split(fileName(curCirc), IO.Path.DirectorySeparatorChar)
                 Dim i As Integer = InStrRev(spl2(spl2.Length - 1), ".")
-                ' The tab title is the last path part cut before its last dot. For example,
-                ' "C:\a\filter.v1.txt" becomes "filter.v1".
+                If i = 0 Then i = Len(spl2(spl2.Length - 1)) + 1
+                ' The tab title is the last path part cut before its last dot, or all of it when it
+                ' has no dot. For example, "C:\a\filter.v1.txt" becomes "filter.v1".
                 wd.TabControl1.TabPages(curCirc).Text = Mid(spl2(spl2.Length - 1), 1, i - 1)
             Else
                 iCount = wd.TabControl1.TabCount
@@ -59,6 +60,7 @@ Partial Public Class Windipoles
                 fileName(iCount) = nomFile
                 Dim spl2() As String = Split(fileName(iCount), IO.Path.DirectorySeparatorChar)
                 Dim i As Integer = InStrRev(spl2(spl2.Length - 1), ".")
+                If i = 0 Then i = Len(spl2(spl2.Length - 1)) + 1
                 Dim tpg As New TabPage(Mid(spl2(spl2.Length - 1), 1, i - 1))
                 AddHandler tpg.GotFocus, AddressOf TabPage_GotFocus
                 vLB1(iCount) = New ToolStripComboBox()

@@ -108,6 +108,20 @@ Public Class FileAndLabelTests
         Assert.Equal(s, f.aStrCircuito())
     End Sub
 
+    ' A file whose name has no dot opens, in a new tab or in this one, titled with the whole name.
+    <Fact>
+    Sub A_file_name_without_a_dot_opens_titled_with_the_whole_name()
+        Dim f = Fresh(), p = Tmp("nodot")
+        Part(enum_RLC.R, enum_groupRLC.load).value = 75
+        IO.File.WriteAllText(p, f.aStrCircuito())
+        For Each bNewTab In {True, False}
+            Part(enum_RLC.R, enum_groupRLC.load).value = 50
+            MainForm.Modal(Sub() f.OpenFile(bNewTab, p))
+            Assert.Equal("FileAndLabelTests_nodot", f.TabControl1.SelectedTab.Text)
+            Assert.Equal(75, Part(enum_RLC.R, enum_groupRLC.load).value)
+        Next
+    End Sub
+
     ' An undo in tab 0 re-reads a circuit without markers; the opened tab keeps its marker list.
     <Fact>
     Sub Markers_of_an_opened_tab_outlive_an_undo_in_tab_0()
