@@ -524,9 +524,9 @@ Partial Public Class Windipoles
 
     Private Sub tbQ_KeyDown(sender As Object, e As KeyEventArgs) Handles tbQ.KeyDown
         If e.KeyCode = Keys.Enter Then
-            ' Q is applied to every inductor. If an inductor exists and the text is not an
-            ' integer, the method leaves at the first inductor with nothing changed and no state
-            ' entry.
+            ' Q is applied to every inductor. If the text is not an integer, the method leaves at
+            ' the first inductor, or before the circuit's Q when there is none, with nothing
+            ' changed and no state entry.
             For i As Integer = 0 To vRLC(curCirc).Length - 1
                 If vRLC(curCirc)(i).tipo = enum_RLC.L Then
 
@@ -539,7 +539,12 @@ Partial Public Class Windipoles
                 End If
 
             Next
-            vExtras(curCirc).Q = Integer.Parse(tbQ.Text)
+            Try
+                vExtras(curCirc).Q = Integer.Parse(tbQ.Text)
+            Catch ex As Exception
+                dlg_Log.logfile(ex, "")
+                Exit Sub
+            End Try
             DSP()
 
             state(curCirc).guardaEstado("Q changed", False)

@@ -228,6 +228,16 @@ Public Class EditingTests
         Assert.Equal({50, 50}, {l.Q, vExtras(0).Q})
     End Sub
 
+    ' Data > Q with text that is not a whole number, and no inductor: nothing changes.
+    <Fact>
+    Sub Q_that_is_not_a_number_changes_nothing()
+        Dim f = Fresh0()
+        Dim q = vExtras(0).Q
+        f.tbQ.Text = "5x"
+        MainForm.Handler("tbQ_KeyDown", f.tbQ, New KeyEventArgs(Keys.Enter))
+        Assert.Equal(q, vExtras(0).Q)
+    End Sub
+
     ' Suffixes: R in ohm (K = 1e3), C in pF (N, U, M = milli), L in nH (U, M, H; trailing Q<n>).
     <Fact>
     Sub Value_suffixes()
