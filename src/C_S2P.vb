@@ -137,8 +137,8 @@ Public Class C_S2P
                         multiplier = 1.0E+03
                     End If
                     ' If the option line has no trailing number, Zo falls back to 50 ohms.
-                    If IsNumeric(vToken(cont)) Then                         'look for Zo impedance
-                        Zo = Double.Parse(vToken(cont))
+                    If Double.TryParse(vToken(cont), Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, us, Nothing) Then 'look for Zo impedance
+                        Zo = Double.Parse(vToken(cont), us)
                     Else
                         Zo = 50 'system's default value
                     End If

@@ -93,6 +93,24 @@ Public Class AnalysisTests
         Assert.Equal(alone, W.Gmx.Y, 4)
     End Sub
 
+    ' The option line's reference impedance is read with "." as the decimal point on a
+    ' comma-decimal locale too.
+    <Theory>
+    <InlineData("de-DE")>
+    <InlineData("fr-FR")>
+    Sub S2PReferenceImpedanceOnACommaLocale(locale As String)
+        Dim s As C_S2P = Part(enum_RLC.s2p, 0, 99, 49, 159, 49, 0, enum_RLC.s2p)
+        s.text = "# MHZ S RI R 75.5" & vbLf & "0.1 0 0 1 0 1 0 0 0" & vbLf
+        Dim c = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(locale)
+        Try
+            s.getFreq()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = c
+        End Try
+        Assert.Equal(75.5, s.Zo)
+    End Sub
+
     ' Nothing between source and load: no short-circuit current, so Zout falls back to the source
     ' impedance and the return loss sits at the floor.
     <Fact>
