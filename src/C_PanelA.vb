@@ -427,9 +427,9 @@ Public Class C_PanelA
                 If x = 0 Then Exit Sub
                 posMrk = e.Location
                 Dim mrk As C_Marker2 = vMrk2(curCirc)(-selectedMrk - 1)
-                ' One pixel of mouse travel moves the marker by one sample. FrFrom is updated too,
-                ' so the next paint's search snaps to that sample.
-                mrk.iFr += x
+                ' One pixel of mouse travel moves the marker by one sample, stopping at the first and
+                ' last. FrFrom is updated too, so the next paint's search snaps to that sample.
+                mrk.iFr = Math.Min(Math.Max(mrk.iFr + x, 0), ptFr.Length - 1)
                 mrk.FrFrom = ptFr(mrk.iFr)
                 Windipoles.DSP()
                 Exit Sub

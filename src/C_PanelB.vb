@@ -268,7 +268,7 @@ Public Class C_PanelB : Inherits Panel
             posMrk = New Point(e.Location)
             ' Recovers the marker index from the negated index+1 encoding.
             With vMrk2(curCirc)(0 - selectedMrkB - 1)
-                .iFr += inxMove
+                .iFr = Math.Min(Math.Max(.iFr + inxMove, 0), ptFr.Length - 1)
                 .FrFrom = ptFr(.iFr)
             End With
             Windipoles.DSP()

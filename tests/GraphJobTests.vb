@@ -231,6 +231,24 @@ Public Class GraphJobTests
         Assert.Equal(ptFr(i + 10), vMrk2(0)(0).FrFrom)
     End Sub
 
+    ' A frequency marker dragged far right, on the gain graph (c = 1) or the Zin graph (c = 4),
+    ' stops on the last sample.
+    <Theory>
+    <InlineData(1)>
+    <InlineData(4)>
+    Sub Marker_dragged_past_the_last_sample(c%)
+        Dim f = Series(enum_RLC.L, 1000)
+        AddMarker(c) : Plot() : panelB.Refresh()
+        Dim mk = vMrk2(0)(0), pnl As Control = If(c = 1, panelA, panelB)
+        Dim p = Point.Round(If(c = 1, oA(0).selRet.ptsGanancia, oA(0).selRet.ptsZsrc)(mk.iFr)) - New Size(2, 2)
+        For Each ev In {"MouseMove", "MouseDown", "MouseMove", "MouseUp"}
+            pnl.GetType().GetMethod(pnl.GetType().Name & "_" & ev, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance) _
+                .Invoke(pnl, {pnl, New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0)})
+            p.X += If(ev = "MouseDown", 1000, 0)
+        Next
+        Assert.Equal(ptFr.Last, mk.FrFrom)
+    End Sub
+
     ' A Zin marker on tab 0 does not blank the graphs of a new tab without markers.
     <Fact>
     Sub Tab_without_markers_after_Zin_marker()
