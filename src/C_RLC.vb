@@ -1597,6 +1597,7 @@ La_otra:
                         If LCase(.text) = "load" Then
                             s_il += 1
                             ReDim Preserve vLoad(s_il)
+                            If rct.Contains(rct2) Then vLoad(s_il) = v
                         Else
                             If rct.Contains(rct2) Then
                                 .bSelected = True

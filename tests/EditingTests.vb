@@ -100,6 +100,15 @@ Public Class EditingTests
         Assert.Equal(vRLC(0).Length, Sel().Length)
     End Sub
 
+    ' A rubber band round the Load label alone selects the load, as one round the Source label
+    ' selects the source.
+    <Fact>
+    Sub Rubber_band_round_the_load_label()
+        Dim f = Fresh0()
+        Drag(550, 5, 600, 35)
+        Assert.All(vRLC(0), Sub(p) Assert.Equal(p.group = enum_groupRLC.load, p.bSelected))
+    End Sub
+
     ' A click inside two parts' boxes picks the part with the nearest end (the C's lower end here,
     ' not the R's), so Ctrl-click selects the C alone.
     <Fact>
