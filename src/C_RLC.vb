@@ -840,7 +840,7 @@ Public Class C_RLC
     Public Overridable Function pinta(ByRef e As PaintEventArgs, ByVal loc2 As Point, ByVal hscroll As Integer, ByVal vscroll As Integer, ByVal bPrint As Boolean, ByVal bDrawOnlyValue As Boolean) As Point
 
         Dim pt As Point
-        Dim rctPan As Rectangle
+        Dim rctPan As Rectangle = panel1.ClientRectangle
         Dim gr As Graphics = e.Graphics
         Dim brush As Brush
         Dim pen As Pen
@@ -871,7 +871,6 @@ Public Class C_RLC
                 e.Graphics.DrawLine(pen, ptLinea(0), ptLinea(1))
                 GoTo salta
             End If
-            rctPan = panel1.ClientRectangle
 
             If tipo = enum_RLC.connector OrElse tipo = enum_RLC.ground OrElse tipo = enum_RLC.source Then
                 gr.DrawLine(pen, ptLinea(0), ptLinea(1))
