@@ -589,12 +589,12 @@ New Double() {0.3129, 0.9080, sqr2, 1.782, 1.9754, 1.9754, 1.782, sqr2, 0.908, 0
             For i = 1 To N
                 Dim value As Double
                 ' busco el valor dependiendo del filtro
-                If S > 0 OrElse S = -3 Then
+                If S > 0 Then
                     ' L = g·R/(2πfc), C = g/(R·2πfc). With N = 4, fc = 10 MHz, R = 50: g1 = 0.7654
                     ' gives 609.1 nH and g2 = 1.8478 gives 588.2 pF.
                     value = tbl(N - 1)(i - 1) / (2 * PI * fc)
                 Else
-                    ' High pass inverts the prototype value, which swaps L and C roles.
+                    ' High pass and stop band invert the prototype value, which swaps L and C roles.
                     value = 1 / (tbl(N - 1)(i - 1) * 2 * PI * fc)
                 End If
 

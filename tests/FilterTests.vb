@@ -57,6 +57,18 @@ Public Class FilterTests
         Assert.InRange(GainAt(10000000.0), -3.07, -3.01)
     End Sub
 
+    ' Butterworth stop band, N = 3, 10 MHz centre, 2 MHz wide: each g is inverted (C = 1/(g·R·2π·BW),
+    ' L = R/(g·2π·BW)) and resonated at the centre: 20.3 dB down at 9.5 MHz (a little more with
+    ' the coils' Q 200), none at 20 MHz.
+    <Theory>
+    <InlineData("L3978.9 C64.3 C795.8 L321.5 L3978.9 C64.3", "chkShunt")>
+    Sub ButterworthStopBand(ladder As String, first As String)
+        Design(Function(f) f.ButterworthToolStripMenuItem, ladder, "Add Butterworth", "OK_Button",
+               "rbSB", first, "tbN", "3", "tbF2", "2m")
+        Assert.InRange(GainAt(9500000.0), -21.0, -20.3)
+        Assert.InRange(GainAt(20000000.0), -0.1, 0)
+    End Sub
+
     ' Chebyshev I, 1 dB ripple (epsilon 0.5088), 12 dB at 15 MHz (high pass: 6.667 MHz) gives
     ' N = 3: g = 2.0236, 0.9941, 2.0236 scaled to the ripple edge the dialog computes (10.07 MHz).
     <Theory>
