@@ -756,7 +756,7 @@ New Double() {0.3129, 0.9080, sqr2, 1.782, 1.9754, 1.9754, 1.782, sqr2, 0.908, 0
                         ElseIf S = -3 Then
                             arResonance(i).id_RLC(i_LP) = rlc.ID
                             pt.Y += Windipoles.ln
-                            rlc = add_LC(1 - i_LP, pt, 1 / (oxp2 * value), True)
+                            rlc = add_LC(1 - i_LP, pt, 1 / (oxp2 * value), False)
                             arResonance(i).id_RLC(1 - i_LP) = rlc.ID
                             arResonance(i).Location = New Point(pt.X, pt.Y + Windipoles.ln)
                             addGround(pt)

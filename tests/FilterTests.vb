@@ -58,10 +58,11 @@ Public Class FilterTests
     End Sub
 
     ' Butterworth stop band, N = 3, 10 MHz centre, 2 MHz wide: each g is inverted (C = 1/(g·R·2π·BW),
-    ' L = R/(g·2π·BW)) and resonated at the centre: 20.3 dB down at 9.5 MHz (a little more with
-    ' the coils' Q 200), none at 20 MHz.
+    ' L = R/(g·2π·BW)) and resonated at the centre, shunt legs to ground: 20.3 dB down at 9.5 MHz
+    ' (a little more with the coils' Q 200), none at 20 MHz.
     <Theory>
     <InlineData("L3978.9 C64.3 C795.8 L321.5 L3978.9 C64.3", "chkShunt")>
+    <InlineData("C1591.5 L160.8 L1989.4 C128.6 C1591.5 L160.8", "chkSeries")>
     Sub ButterworthStopBand(ladder As String, first As String)
         Design(Function(f) f.ButterworthToolStripMenuItem, ladder, "Add Butterworth", "OK_Button",
                "rbSB", first, "tbN", "3", "tbF2", "2m")
