@@ -664,7 +664,7 @@ Namespace WinDipoles
                     If tI > -1 AndAlso S <> -3 Then
                         eFCut = F(tI)
                     ElseIf S = -3 Then 'calcula la frecuencia de ref..
-                        Fcut = F(1) + F1
+                        Fcut = F1
                         eFCut = F(1)
                     Else
                         eFCut = F(s1) / (((10 ^ (0.1 * A(s1))) - 1) ^ (0.5 / N)) 'frecuencia de corte del PB
@@ -879,9 +879,10 @@ Namespace WinDipoles
                 If S = 2 Then fr = eFCut
                 For I = 1 To N
                     Dim cval As Double
-                    ' Prototype value g is scaled to the frequency fr. Low pass and band types use
-                    ' g/(2·pi·fr); high pass uses 1/(g·2·pi·fr), which swaps the L and C roles.
-                    If S > 0 OrElse S = -3 Then
+                    ' Prototype value g is scaled to the frequency fr. Low pass and band pass use
+                    ' g/(2·pi·fr); high pass and notch use 1/(g·2·pi·fr), which swaps the L and C
+                    ' roles.
+                    If S > 0 Then
                         cval = val(I) / (2 * Math.PI * fr)
                     Else
                         cval = 1 / (val(I) * 2 * Math.PI * fr)

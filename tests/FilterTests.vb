@@ -70,6 +70,21 @@ Public Class FilterTests
         Assert.InRange(GainAt(20000000.0), -0.1, 0)
     End Sub
 
+    ' Chebyshev I (3 dB ripple) stop band, N = 3, 10 MHz centre, 2 MHz wide: the g values are
+    ' inverted, scaled to the bandwidth and resonated at the centre. Chebyshev I (g = 3.35, 0.71,
+    ' 3.35) is 27.5 dB down at 9.5 MHz and notches at 10 MHz.
+    <Theory>
+    <InlineData(0, 9500000.0, -28.2, -27.3)>
+    Sub StopBand(i As Integer, fr As Double, lo As Double, hi As Double)
+        Dim f = MainForm.Fresh()
+        ViaMenu({f.nmChebyshevI, f.BesselToolStripMenuItem}(i), Sub(d)
+                                                                   Fill(d, "rbSB", "tbN", "3", "tbF2", "2m")
+                                                                   Click(d, "OK_Button")
+                                                               End Sub)
+        Assert.InRange(GainAt(fr), lo, hi)
+        Assert.InRange(GainAt(10000000.0), -200, -20)
+    End Sub
+
     ' Chebyshev I, 1 dB ripple (epsilon 0.5088), 12 dB at 15 MHz (high pass: 6.667 MHz) gives
     ' N = 3: g = 2.0236, 0.9941, 2.0236 scaled to the ripple edge the dialog computes (10.07 MHz).
     <Theory>
