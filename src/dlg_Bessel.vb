@@ -580,7 +580,7 @@ Public Class dlg_Bessel
                         ' For low/high pass without an exact 3 dB entry, the reference is scaled
                         ' back to the 3 dB point: fRef = F / (10^(0.1·A) - 1)^(1/(2N)). Example:
                         ' F=1 kHz, A=6 dB, N=3 gives fRef ≈ 833 Hz.
-                        If S = -3 Then Fcut = F(1) + f0 / (2 * Math.PI) : fRef = F(1) Else fRef = F(ubAplha) / (Math.Pow(10.0, 0.1 * A(ubAplha)) - 1) ^ (0.5 / N)
+                        If S = -3 Then Fcut = f0 / (2 * Math.PI) : fRef = F(1) Else fRef = F(ubAplha) / (Math.Pow(10.0, 0.1 * A(ubAplha)) - 1) ^ (0.5 / N)
                     End If
                 End If
 
@@ -744,11 +744,11 @@ Public Class dlg_Bessel
                 If S = 2 Then wc = fRef
                 ' Denormalises each element for frequency wc and load R. When zzz*S > 0 the
                 ' element is an inductor, L = g·R/(2π·wc). Otherwise it is a capacitor, C =
-                ' g/(R·2π·wc). High-pass (S=-1) uses 1/g instead of g. Example: g=1, wc=1000, R=50
-                ' gives L ≈ 7.96 mH, or C ≈ 3.18 µF.
+                ' g/(R·2π·wc). High-pass (S=-1) and stop band (S=-3) use 1/g instead of g. Example:
+                ' g=1, wc=1000, R=50 gives L ≈ 7.96 mH, or C ≈ 3.18 µF.
                 For k = 1 To N
                     Dim rWn As Double
-                    If S > 0 OrElse S = -3 Then
+                    If S > 0 Then
                         rWn = vRed(k) / (2 * Math.PI * wc)
                     Else
                         rWn = 1.0 / (vRed(k) * 2 * Math.PI * wc)

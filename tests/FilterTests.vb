@@ -70,11 +70,12 @@ Public Class FilterTests
         Assert.InRange(GainAt(20000000.0), -0.1, 0)
     End Sub
 
-    ' Chebyshev I (3 dB ripple) stop band, N = 3, 10 MHz centre, 2 MHz wide: the g values are
-    ' inverted, scaled to the bandwidth and resonated at the centre. Chebyshev I (g = 3.35, 0.71,
-    ' 3.35) is 27.5 dB down at 9.5 MHz and notches at 10 MHz.
+    ' Chebyshev I (3 dB ripple) and Bessel stop band, N = 3, 10 MHz centre, 2 MHz wide: the g values
+    ' are inverted, scaled to the bandwidth and resonated at the centre. Chebyshev I (g = 3.35, 0.71,
+    ' 3.35) is 27.5 dB down at 9.5 MHz; Bessel passes at 5 MHz; both notch at 10 MHz.
     <Theory>
     <InlineData(0, 9500000.0, -28.2, -27.3)>
+    <InlineData(1, 5000000.0, -0.1, 0)>
     Sub StopBand(i As Integer, fr As Double, lo As Double, hi As Double)
         Dim f = MainForm.Fresh()
         ViaMenu({f.nmChebyshevI, f.BesselToolStripMenuItem}(i), Sub(d)
