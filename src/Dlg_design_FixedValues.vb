@@ -676,8 +676,8 @@ Public Class dlg_design_FixedValues
                 If i > -1 AndAlso S <> -3 Then
                     W = F(i)
                 ElseIf S = -3 Then
-                    ' Example: 10 MHz with 0.3 MHz bandwidth gives Fcut = 10.3 MHz.
-                    Fcut = F(1) + Fstop
+                    ' The stop band scales to its width: 0.3 MHz bandwidth gives Fcut = 0.3 MHz.
+                    Fcut = Fstop
                     W = F(1)
                 Else
                     W = F(ktemp) / ((10 ^ (0.1 * A(ktemp)) - 1) ^ (1 / 2 / N))
@@ -899,7 +899,7 @@ Public Class dlg_design_FixedValues
             '
             Dim ntmp As Int32 = nLT
             ' Band pass scales to W (the bandwidth). The other types use Fcut, which for band stop
-            ' was set to F1 plus the bandwidth.
+            ' was set to the bandwidth.
             Dim F2temp As Double = Fcut
             If S = 2 Then
                 F2temp = W
@@ -911,11 +911,11 @@ Public Class dlg_design_FixedValues
                 ' Value.
                 '
                 Dim CC As Double
-                ' Denormalization. Low-pass style values become g/(2*pi*f) and high pass becomes
-                ' 1/(g*2*pi*f). The next step then multiplies by R for inductors and divides by R
-                ' for capacitors. With g = 1, R = 50 and f = 10 MHz this gives 795.8 nH and 318.3
-                ' pF.
-                If S > 0 OrElse S = -3 Then
+                ' Denormalization. Low-pass style values become g/(2*pi*f) and high pass and stop
+                ' band become 1/(g*2*pi*f). The next step then multiplies by R for inductors and
+                ' divides by R for capacitors. With g = 1, R = 50 and f = 10 MHz this gives 795.8 nH
+                ' and 318.3 pF.
+                If S > 0 Then
                     CC = aK(k) / (2 * PI * F2temp)
                 Else
                     CC = 1 / (aK(k) * 2 * PI * F2temp)
