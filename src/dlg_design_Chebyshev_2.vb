@@ -845,10 +845,10 @@ tbdB1_LostFocus_Exit:
             X0 = Fcut
             If S = 2 Then X0 = X
             For KF = 1 To N
-                If S > 0 OrElse S = -3 Then
+                If S > 0 Then
                     ' This turns each coefficient into a component value at X0. With g = 1, X0 =
                     ' 10 MHz and R = 50 ohm: series L = 50/(2π·1e7) ≈ 796 nH and shunt C =
-                    ' 1/(2π·1e7·50) ≈ 318 pF. High-pass inverts both g and 2πX0 instead.
+                    ' 1/(2π·1e7·50) ≈ 318 pF. High-pass and notch invert both g and 2πX0 instead.
                     Rval = arrCoef(KF) / (2 * Math.PI * X0)
                 Else
                     Rval = 1 / (arrCoef(KF) * 2 * Math.PI * X0)
