@@ -875,10 +875,10 @@ Public Class dlg_design_Cauer
                 wt = wc
             End If
             ' Turns each normalized value g into henries or farads at wt, given in Hz. Low pass
-            ' and notch use g/(2π·wt); high pass uses 1/(2π·wt·g), the low-to-high inversion. For
-            ' g = 1 and wt = 10 MHz this gives 1.5915e-8 before impedance scaling.
+            ' and band pass use g/(2π·wt); high pass and notch use 1/(2π·wt·g), the low-to-high
+            ' inversion. For g = 1 and wt = 10 MHz this gives 1.5915e-8 before impedance scaling.
             For Cn = 1 To N
-                If S > 0 OrElse S = -3 Then
+                If S > 0 Then
                     Ld = coef(Cn) / (2 * Math.PI * wt)
                 Else
                     Ld = 1 / (coef(Cn) * 2 * Math.PI * wt)
