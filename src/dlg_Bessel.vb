@@ -931,7 +931,7 @@ Public Class dlg_Bessel
                                 p(k).id_RLC(itemp) = RLC.ID
                                 r0.Y += Windipoles.ln
 
-                                RLC = add_LC(1 - itemp, r0, 1.0 / (pw0 * rWn), True)
+                                RLC = add_LC(1 - itemp, r0, 1.0 / (pw0 * rWn), False)
                                 p(k).id_RLC(1 - itemp) = RLC.ID
                                 p(k).Location = New Point(r0.X, r0.Y + Windipoles.ln)
 

@@ -72,14 +72,16 @@ Public Class FilterTests
 
     ' Chebyshev I (3 dB ripple) and Bessel stop band, N = 3, 10 MHz centre, 2 MHz wide: the g values
     ' are inverted, scaled to the bandwidth and resonated at the centre. Chebyshev I (g = 3.35, 0.71,
-    ' 3.35) is 27.5 dB down at 9.5 MHz; Bessel passes at 5 MHz; both notch at 10 MHz.
+    ' 3.35) is 27.5 dB down at 9.5 MHz; Bessel passes at 5 MHz, and series first (shunt legs to
+    ' ground) as shunt first at 9.5 MHz; all notch at 10 MHz.
     <Theory>
-    <InlineData(0, 9500000.0, -28.2, -27.3)>
-    <InlineData(1, 5000000.0, -0.1, 0)>
-    Sub StopBand(i As Integer, fr As Double, lo As Double, hi As Double)
+    <InlineData(0, "chkShunt", 9500000.0, -28.2, -27.3)>
+    <InlineData(1, "chkShunt", 5000000.0, -0.1, 0)>
+    <InlineData(1, "chkSeries", 9500000.0, -6.6, -6.0)>
+    Sub StopBand(i As Integer, first As String, fr As Double, lo As Double, hi As Double)
         Dim f = MainForm.Fresh()
         ViaMenu({f.nmChebyshevI, f.BesselToolStripMenuItem}(i), Sub(d)
-                                                                   Fill(d, "rbSB", "tbN", "3", "tbF2", "2m")
+                                                                   Fill(d, "rbSB", first, "tbN", "3", "tbF2", "2m")
                                                                    Click(d, "OK_Button")
                                                                End Sub)
         Assert.InRange(GainAt(fr), lo, hi)
