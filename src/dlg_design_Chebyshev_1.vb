@@ -415,10 +415,12 @@ Namespace WinDipoles
         End Sub
         ''' <summary>
         ''' Runs for any of the four boxes losing focus: strips a K, M or G suffix left in the dB
-        ''' boxes by band mode, then derives eps from dB1.
+        ''' boxes by band mode, then derives eps from dB1. Band types hold F Low and F High there,
+        ''' so they keep the typed ripple.
         ''' </summary>
         Private Sub tbdB1_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbdB2.LostFocus, tbF2.LostFocus, tbdB1.LostFocus, tbF1.LostFocus
             Try
+                If S > 1 OrElse S = -3 Then Exit Sub
                 Dim tDB As String = tbdB1.Text
                 Dim r1 As System.Text.RegularExpressions.Match
                 Dim auxDb As Double

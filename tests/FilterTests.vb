@@ -88,6 +88,21 @@ Public Class FilterTests
         Assert.InRange(GainAt(10000000.0), -200, -20)
     End Sub
 
+    ' In a band type the dB boxes hold F Low and F High: leaving a frequency box keeps the typed
+    ' ripple (it was taken from F Low's 9.85 MHz as 9.85 dB).
+    <Theory>
+    <InlineData(0)>
+    Sub BandKeepsTypedRipple(i As Integer)
+        Dim f = MainForm.Fresh()
+        ViaMenu({f.nmChebyshevI, f.ChebyshevIIToolStripMenuItem, f.CauerStripMenuItem4}(i),
+                Sub(d)
+                    Fill(d, "tbRipple", "0.5", "rbPB")
+                    Ctl(Of TextBox)(d, "tbF1").Focus()
+                    Ctl(Of TextBox)(d, "tbF2").Focus()
+                    Assert.Equal("0.5", Ctl(Of TextBox)(d, "tbRipple").Text)
+                End Sub)
+    End Sub
+
     ' Chebyshev I, 1 dB ripple (epsilon 0.5088), 12 dB at 15 MHz (high pass: 6.667 MHz) gives
     ' N = 3: g = 2.0236, 0.9941, 2.0236 scaled to the ripple edge the dialog computes (10.07 MHz).
     <Theory>
