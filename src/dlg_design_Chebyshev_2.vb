@@ -416,11 +416,13 @@ rb_CheckedChanged_Exit:
         Return
     End Sub
     ''' <summary>
-    ''' This runs when any of the four frequency or dB boxes loses focus.
+    ''' This runs when any of the four frequency or dB boxes loses focus. Band types hold F Low and
+    ''' F High in the dB boxes, so they keep the typed ripple.
     ''' </summary>
     Private Sub tbdB1_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbF1.LostFocus, tbF2.LostFocus, tbdB1.LostFocus, tbdB2.LostFocus
         Static enUso As Boolean = False
         If enUso Then Exit Sub
+        If S > 1 OrElse S = -3 Then Exit Sub
         Dim sVerb As String
         ' This local F hides the F array field. It holds the number in tbdB1, taken from the
         ' prefix when a unit letter is present; text that does not parse leaves it 0.

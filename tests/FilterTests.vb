@@ -92,6 +92,7 @@ Public Class FilterTests
     ' ripple (it was taken from F Low's 9.85 MHz as 9.85 dB).
     <Theory>
     <InlineData(0)>
+    <InlineData(1)>
     Sub BandKeepsTypedRipple(i As Integer)
         Dim f = MainForm.Fresh()
         ViaMenu({f.nmChebyshevI, f.ChebyshevIIToolStripMenuItem, f.CauerStripMenuItem4}(i),
@@ -100,6 +101,8 @@ Public Class FilterTests
                     Ctl(Of TextBox)(d, "tbF1").Focus()
                     Ctl(Of TextBox)(d, "tbF2").Focus()
                     Assert.Equal("0.5", Ctl(Of TextBox)(d, "tbRipple").Text)
+                    ' Chebyshev II keeps its settings between openings: low pass and ripple 1 again.
+                    Fill(d, "rbLP", "tbRipple", "1")
                 End Sub)
     End Sub
 
