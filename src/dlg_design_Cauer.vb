@@ -424,12 +424,14 @@ Public Class dlg_design_Cauer
     ''' <summary>
     ''' Cuts a trailing K, M or G from the dB boxes, then recomputes ε = √(10^(dB/10) − 1) and
     ''' writes it to tbRipple; 3 dB gives 0.9976. A result at or below 0, or at or above 5 (about
-    ''' 14.15 dB), falls back to ε = 1.
+    ''' 14.15 dB), falls back to ε = 1. Band types hold F Low and F High in the dB boxes, so they
+    ''' keep the typed ripple.
     ''' </summary>
     Private Sub tbdB1_LostFocus(sender As Object, e As EventArgs) Handles tbdB1.LostFocus, tbF1.LostFocus, tbdB2.LostFocus, tbF2.LostFocus
         'filtra datos de entrada para eliminar las K M G
         Dim dBIn As Double
         Try
+            If S > 1 OrElse S = -3 Then Exit Sub
             Dim sTxt As String = tbdB1.Text
             Dim mFound As Match = Regex.Match(sTxt, "[G|M|K]", RegexOptions.IgnoreCase)
             If mFound.Success Then

@@ -93,6 +93,7 @@ Public Class FilterTests
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
+    <InlineData(2)>
     Sub BandKeepsTypedRipple(i As Integer)
         Dim f = MainForm.Fresh()
         ViaMenu({f.nmChebyshevI, f.ChebyshevIIToolStripMenuItem, f.CauerStripMenuItem4}(i),
