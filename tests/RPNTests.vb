@@ -22,13 +22,6 @@ Public Class RPNTests
         Assert.Equal(2.98, cell.eval().Re, 10)
     End Sub
 
-    ' floor gives a new value: the variable it reads keeps 2.5 for the rest of the formula.
-    <Fact>
-    Sub FloorKeepsVariable()
-        RPN.vVarsCjos = {New ComplexOld(2.5)}
-        Assert.Equal(4.5, RPN.parse("floor(x)+x", True).eval().Re, 10)
-    End Sub
-
     ' ASTold, RPN's sibling: opReduce folds 2*3 and drops entries, and eval still reads x+6.
     <Fact>
     Sub ASToldEvalAfterReduce()
@@ -38,17 +31,11 @@ Public Class RPNTests
         Assert.Equal(7, ast.eval().Re, 10)
     End Sub
 
-    ' floor gives a new value: the variable it reads keeps 2.5 for the rest of the formula.
-    <Fact>
-    Sub ASToldFloorKeepsVariable()
-        ASTold.vVarsCjos = {New ComplexOld(2.5)}
-        Assert.Equal(4.5, ASTold.parse("floor(x)+x").eval().Re, 10)
-    End Sub
-
     ' Both parsers read a text alike, and again after folding: a substituted minus after "*" is
     ' unary, brackets side by side multiply, "%" is a hundredth, and a name starting with i is a
-    ' variable, not i times a name. x = 2.5.
+    ' variable, not i times a name; floor gives a new value, and x keeps 2.5 for the rest.
     <Theory>
+    <InlineData("floor(x)+x", 4.5, 0)>
     <InlineData("2*–x", -5, 0)>
     <InlineData("(x)(2)", 5, 0)>
     <InlineData("50%", 0.5, 0)>
